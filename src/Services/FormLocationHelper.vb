@@ -1,0 +1,342 @@
+#Region "Imports"
+Imports System.Runtime.InteropServices
+Imports System.Windows.Forms
+
+Imports DevExpress.Utils
+Imports DevExpress.XtraEditors
+#End Region
+
+Namespace Services
+''' <summary>
+''' Form 표시 위치 및 좌표 계산을 전담하는 클래스입니다.
+''' 프로젝트 표준 설계 원칙 3: Form 표시 위치 전담 헬퍼 클래스 위임.
+''' </summary>
+Public NotInheritable Class FormLocationHelper
+
+    ''' <summary>
+    ''' Windows 10 1607 이후 지원되는 PerMonitorV2 API. Form의 창 DPI를 직접 조회합니다.
+    ''' </summary>
+    <DllImport("user32.dll")>
+    Private Shared Function GetDpiForWindow(hwnd As IntPtr) As UInteger
+    End Function
+
+    ''' <summary>
+    ''' 96 DPI is the logical unit. Saved sizes and default offsets are expressed at this DPI.
+    ''' </summary>
+    Private Const BaseDpi As Double = 96.0
+    Private Const DefaultChildOffsetAt96Dpi As Integer = 80
+
+    Private Sub New()
+    End Sub
+
+    ''' <summary>
+    ''' Form의 현재 DPI를 반환합니다.
+    ''' DevExpress 스킨/테마 변경으로 Form.DeviceDpi가 96 초과 값으로 갱신될 수 있으며,
+    ''' 이 경우 Form.DeviceDpi를 우선합니다. DeviceDpi 가 96(기본값)이면 Win32 API
+    ''' GetDpiForWindow → Graphics.DpiX 순으로 폴백하여 실제 DPI를 검출합니다.
+    ''' </summary>
+    Public Shared Function GetEffectiveDpi(form As Form) As Integer
+        ' A null or disposed form reports 96, so callers always get a positive divisor.
+        If form Is Nothing OrElse form.IsDisposed Then
+            Return CInt(BaseDpi)
+        End If
+
+        ' A DeviceDpi above 96 is taken as it is. A value of exactly 96 may just be the default,
+        ' so the checks below look for the real DPI.
+        If form.DeviceDpi > 96 Then
+            Return form.DeviceDpi
+        End If
+
+        If form.IsHandleCreated Then
+            Try
+                ' Only values from 72 to 960 are accepted. The Try keeps a missing or failing
+                ' entry point from escaping.
+                Dim hwndDpi As UInteger = GetDpiForWindow(form.Handle)
+                If hwndDpi >= 72 AndAlso hwndDpi <= 960 Then
+                    Return CInt(hwndDpi)
+                End If
+            Catch
+            End Try
+        End If
+
+        Try
+            Using g As Graphics = form.CreateGraphics()
+                If g.DpiX >= 72 Then
+                    Return CInt(g.DpiX)
+                End If
+            End Using
+        Catch
+        End Try
+
+        ' This is reached when every probe failed or reported less than 72.
+        If form.DeviceDpi > 0 Then
+            Return form.DeviceDpi
+        End If
+        Return CInt(BaseDpi)
+    End Function
+
+    Public Shared Function GetDpiScale(form As Form) As Double
+        Return GetEffectiveDpi(form) / BaseDpi
+    End Function
+
+    ''' <summary>
+    ''' 96 DPI 기준의 값을 현재 Form의 DPI로 환산합니다. auto-scale 된 DevExpress 폼에서
+    ''' 런타임 생성 픽셀 오프셋을 맞출 때 사용합니다.
+    ''' </summary>
+    Public Shared Function ScaleLogicalPx(form As Form, logicalPx As Integer) As Integer
+        ' CInt rounds to the nearest integer, with halves going to even. For example, 80 logical
+        ' pixels at 144 DPI become 120.
+        Return CInt(logicalPx * GetDpiScale(form))
+    End Function
+
+    ''' <summary>
+    ''' 현재 Form의 Bounds와 DPI 및 창 상태를 UserAppSettings 객체에 저장합니다.
+    ''' 반디집처럼 최소화/최대화 상태에서는 RestoreBounds를 사용하여
+    ''' 원래 창 크기를 보존합니다.
+    ''' DPI 를 96 기준 논리 픽셀로 정규화해 저장합니다. (노트북은 DPI 가 자주
+    ''' 변하므로, Form 의 현재 DPI 로 정규화하지 않으면 듀얼 모니터 간 이동 시 좌표·크기가 왜곡될 수 있음)
+    ''' </summary>
+    Public Shared Sub SaveMainFormBounds(form As Form, settings As Models.UserAppSettings)
+        If form Is Nothing OrElse settings Is Nothing Then
+            Return
+        End If
+
+        settings.IsMaximized = (form.WindowState = FormWindowState.Maximized)
+        ' For a maximized or minimized window, RestoreBounds holds the normal size, so reopening
+        ' restores that size instead of the full screen.
+        Dim bounds As Rectangle = If(form.WindowState = FormWindowState.Normal, form.Bounds, form.RestoreBounds)
+
+        If bounds.Width > 0 AndAlso bounds.Height > 0 Then
+            Dim scale As Double = GetDpiScale(form)
+            settings.HasWindowBounds = True
+            ' Position stays in screen pixels, and only the size is converted to 96 DPI logical
+            ' pixels. A width of 1530 at 144 DPI is saved as 1020.
+            settings.WindowX = CInt(bounds.X)
+            settings.WindowY = CInt(bounds.Y)
+            settings.WindowWidth = Math.Max(320, CInt(bounds.Width / scale))
+            settings.WindowHeight = Math.Max(240, CInt(bounds.Height / scale))
+            ' Sizes are already normalized, so 96 is always recorded here and restore scales by
+            ' current DPI / 96.
+            settings.WindowDpi = CInt(BaseDpi)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' 저장된 창 크기(96 DPI 기준 논리 값)를 현재 Monitor DPI에 맞게 변환하여 복원합니다.
+    ''' Form.DeviceDpi는 창 이동 시 자동 업데이트되지 않으므로, GetEffectiveDpi 로
+    ''' 실제 모니터 DPI를 조회합니다. 변환 후 자동 스케일링이 추가 변환하더라도
+    ''' 배율이 상쇄되어 물리 픽셀이 저장 원본과 일치하게 됩니다.
+    ''' </summary>
+    Public Shared Sub RestoreMainFormBounds(form As Form, settings As Models.UserAppSettings, defaultLogicalWidth As Integer, defaultLogicalHeight As Integer)
+        If form Is Nothing Then
+            Return
+        End If
+
+        Dim effectiveDpi As Integer = GetEffectiveDpi(form)
+        Dim scale As Double = effectiveDpi / BaseDpi
+
+        Dim minSize As Size = form.MinimumSize
+
+        ' Without Manual, the form's start position setting would override the bounds set below
+        ' when the form is shown.
+        form.StartPosition = FormStartPosition.Manual
+
+        If settings IsNot Nothing AndAlso settings.HasWindowBounds Then
+            ' 저장 DPI 대비 현재 DPI 의 크기 비율(ratio)을 계산하여 저장된 값을 변환.
+            ' 96 DPI 초과 구간의 세밀한 DPI 변화도 반영되도록 정수 배율 계단(150/175/200%)에 한정하지 않은 연속 값 사용.
+            Dim savedDpi As Integer = If(settings.WindowDpi >= 72, settings.WindowDpi, CInt(BaseDpi))
+            ' A saved DPI under 72 is read as 96. A width of 1020 saved at 96 and shown at 120 DPI
+            ' gives a ratio of 1.25 and a width of 1275.
+            Dim ratio As Double = effectiveDpi / savedDpi
+
+            Dim width As Integer = ScaleSavedLength(settings.WindowWidth, ratio, minSize.Width)
+            Dim height As Integer = ScaleSavedLength(settings.WindowHeight, ratio, minSize.Height)
+
+            Dim candidateBounds As New Rectangle(settings.WindowX, settings.WindowY, width, height)
+            ' Size is clamped between the minimum and the work area, and the window is moved fully
+            ' onto the screen whose overlap with its top strip is largest.
+            form.Bounds = FormLocationAdjustment(candidateBounds, minSize)
+        Else
+            ' The default size is treated as 96 DPI logical pixels and centered on the primary
+            ' work area.
+            Dim width As Integer = Math.Max(minSize.Width, CInt(defaultLogicalWidth * scale))
+            Dim height As Integer = Math.Max(minSize.Height, CInt(defaultLogicalHeight * scale))
+            Dim workArea As Rectangle = Screen.PrimaryScreen.WorkingArea
+            width = Math.Min(width, workArea.Width)
+            height = Math.Min(height, workArea.Height)
+            Dim x As Integer = workArea.Left + Math.Max(0, (workArea.Width - width) \ 2)
+            Dim y As Integer = workArea.Top + Math.Max(0, (workArea.Height - height) \ 2)
+            form.Bounds = New Rectangle(x, y, width, height)
+        End If
+
+        ' Maximizing after Bounds is set keeps the computed rectangle as the size to return to.
+        If settings IsNot Nothing AndAlso settings.IsMaximized Then
+            form.WindowState = FormWindowState.Maximized
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' 96 DPI 기준 저장 값에 변환 비율을 곱해 최종 길이를 계산합니다. NaN/무한대/음수 같은
+    ''' 비정상 값은 최소 허용길이로 대체하고, 단일 축 크기는 Short.MaxValue 로 제한합니다.
+    ''' </summary>
+    Private Shared Function ScaleSavedLength(savedValue As Integer, ratio As Double, minValue As Integer) As Integer
+        ' For example, 1020 x 1.5 = 1530. NaN or results under minValue return minValue, and
+        ' results over 32767 return 32767 unless minValue is larger.
+        Dim scaled As Double = Math.Round(savedValue * ratio)
+        If Double.IsNaN(scaled) OrElse scaled < minValue Then
+            Return minValue
+        ElseIf scaled > Short.MaxValue Then
+            Return Math.Max(minValue, CInt(Short.MaxValue))
+        Else
+            Return CInt(scaled)
+        End If
+    End Function
+
+    ''' <summary>화면 밖으로 벗어나지 않도록 크기를 축소하고 좌표를 보정합니다.</summary>
+    Public Shared Function FormLocationAdjustment(candidate As Rectangle, minSize As Size) As Rectangle
+        Dim best As Screen = FindBestIntersectingScreen(candidate)
+        If best IsNot Nothing Then
+            Dim wa As Rectangle = best.WorkingArea
+            ' The work area wins over minSize when it is smaller, so the window never exceeds that
+            ' screen.
+            Dim width As Integer = Math.Min(Math.Max(minSize.Width, candidate.Width), wa.Width)
+            Dim height As Integer = Math.Min(Math.Max(minSize.Height, candidate.Height), wa.Height)
+            ' Left is pulled in from the right edge first and then from the left, so the top-left
+            ' corner always stays on the screen.
+            Dim x As Integer = Math.Max(wa.Left, Math.Min(candidate.Left, wa.Right - width))
+            Dim y As Integer = Math.Max(wa.Top, Math.Min(candidate.Top, wa.Bottom - height))
+            Return New Rectangle(x, y, width, height)
+        End If
+
+        ' No screen shows enough of the top strip, so the window is centered on the primary work
+        ' area.
+        Dim pwa As Rectangle = Screen.PrimaryScreen.WorkingArea
+        Dim cappedW As Integer = Math.Min(Math.Max(minSize.Width, candidate.Width), pwa.Width)
+        Dim cappedH As Integer = Math.Min(Math.Max(minSize.Height, candidate.Height), pwa.Height)
+        Dim cx As Integer = pwa.Left + Math.Max(0, (pwa.Width - cappedW) \ 2)
+        Dim cy As Integer = pwa.Top + Math.Max(0, (pwa.Height - cappedH) \ 2)
+        Return New Rectangle(cx, cy, cappedW, cappedH)
+    End Function
+
+    ''' <summary>하위 폼을 owner 창 기준 오프셋 위치(owner 가 없거나 최소화된 경우 화면 중앙)에 배치합니다.</summary>
+    Public Shared Sub ApplyChildFormLocation(child As Form, owner As Form, Optional logicalOffsetPx As Integer = 80)
+        If child Is Nothing Then
+            Return
+        End If
+
+        child.StartPosition = FormStartPosition.Manual
+        ' The offset is scaled by the child's DPI, not the owner's.
+        Dim logicalOffset As Integer = ScaleLogicalPx(child, logicalOffsetPx)
+
+        Dim workingArea As Rectangle
+        Dim x As Integer
+        Dim y As Integer
+
+        If owner IsNot Nothing AndAlso Not owner.IsDisposed AndAlso owner.WindowState <> FormWindowState.Minimized Then
+            workingArea = Screen.FromControl(owner).WorkingArea
+            x = owner.Left + logicalOffset
+            y = owner.Top + logicalOffset
+        Else
+            ' A minimized owner gives no useful position, so the child is centered on the owner's
+            ' screen.
+            workingArea = If(owner IsNot Nothing AndAlso Not owner.IsDisposed, Screen.FromControl(owner).WorkingArea, Screen.PrimaryScreen.WorkingArea)
+            x = workingArea.Left + Math.Max(0, (workingArea.Width - child.Width) \ 2)
+            y = workingArea.Top + Math.Max(0, (workingArea.Height - child.Height) \ 2)
+        End If
+
+        ' Taking the maximum with the work area edge means a child larger than the work area is
+        ' pinned to its left or top edge.
+        Dim maxLeft As Integer = Math.Max(workingArea.Left, workingArea.Right - child.Width)
+        Dim maxTop As Integer = Math.Max(workingArea.Top, workingArea.Bottom - child.Height)
+        Dim clampedLeft As Integer = Math.Max(workingArea.Left, Math.Min(x, maxLeft))
+        Dim clampedTop As Integer = Math.Max(workingArea.Top, Math.Min(y, maxTop))
+        child.Location = New Point(clampedLeft, clampedTop)
+    End Sub
+
+    ''' <summary>
+    ''' DevExpress SimpleButton 텍스트가 버튼 크기에 맞지 않을 때 자동으로 크기를 조정합니다.
+    ''' 텍스트 길이, 폰트 변경, 아이콘 유무와 관계없이 항상 텍스트가 완전히 표시되도록 합니다.
+    ''' </summary>
+    Public Shared Sub EnsureButtonTextFits(btn As SimpleButton, ownerForm As Form, Optional horizontalPaddingAt96Dpi As Integer = 28, Optional minHeightAt96Dpi As Integer = 28, Optional minWidthAt96Dpi As Integer = 0)
+        If btn Is Nothing Then
+            Return
+        End If
+
+        Dim font As Font
+        ' The button's own font is used only when UseFont is set. Otherwise the DevExpress default
+        ' font is used, then the control font.
+        If btn.Appearance.Options.UseFont AndAlso btn.Appearance.Font IsNot Nothing Then
+            font = btn.Appearance.Font
+        Else
+            font = If(WindowsFormsSettings.DefaultFont, btn.Font)
+        End If
+
+        ' NoPrefix makes an ampersand count as a visible character. SingleLine matches one-line
+        ' button text.
+        Dim textSize As Size = TextRenderer.MeasureText(If(btn.Text, String.Empty), font, New Size(Integer.MaxValue, Integer.MaxValue), TextFormatFlags.NoPrefix Or TextFormatFlags.SingleLine)
+        Dim iconExtra As Integer = 0
+
+        If btn.ImageOptions.HasSvgImage Then
+            ' An SVG without a set size counts as 16 pixels wide, plus an 8 pixel gap, both at 96
+            ' DPI.
+            Dim svgWidth As Integer = If(btn.ImageOptions.SvgImageSize.Width > 0, btn.ImageOptions.SvgImageSize.Width, 16)
+            iconExtra = ScaleLogicalPx(ownerForm, svgWidth + 8)
+        End If
+
+        Dim requiredWidth As Integer = textSize.Width + iconExtra + ScaleLogicalPx(ownerForm, horizontalPaddingAt96Dpi)
+        Dim requiredHeight As Integer = Math.Max(ScaleLogicalPx(ownerForm, minHeightAt96Dpi), textSize.Height + ScaleLogicalPx(ownerForm, 10))
+        Dim minWidth As Integer = If(minWidthAt96Dpi > 0, ScaleLogicalPx(ownerForm, minWidthAt96Dpi), 0)
+
+        Dim calcBestWidth As Integer = 0
+        Dim calcBestHeight As Integer = 0
+        Try
+            ' If CalcBestSize throws, the measurement above is used alone.
+            Dim calcSize As Size = btn.CalcBestSize()
+            If calcSize.Width > 0 Then
+                calcBestWidth = calcSize.Width + ScaleLogicalPx(ownerForm, 10)
+            End If
+            If calcSize.Height > 0 Then
+                calcBestHeight = calcSize.Height + ScaleLogicalPx(ownerForm, 2)
+            End If
+        Catch
+        End Try
+
+        ' The larger of the two measurements wins, and the optional minimum width acts as a floor.
+        Dim newWidth As Integer = Math.Max(minWidth, Math.Max(requiredWidth, calcBestWidth))
+        Dim newHeight As Integer = Math.Max(requiredHeight, calcBestHeight)
+
+        ' MinimumSize is set as well, so layout cannot shrink the button below the measured size.
+        btn.MinimumSize = New Size(newWidth, newHeight)
+        btn.Size = New Size(newWidth, newHeight)
+    End Sub
+
+    ''' <summary>
+    ''' 화면과 교차하는 후보 중 교차(clipped) 면적이 가장 큰 Screen을 반환합니다.
+    ''' 후보가 여러 화면을 걸칠 때 교차 면적이 가장 큰 화면을 선택합니다.
+    ''' </summary>
+    Private Shared Function FindBestIntersectingScreen(candidate As Rectangle) As Screen
+        ' Max(1, ...) keeps the strip non-empty for zero-size candidates. Only the top 50 pixels
+        ' count toward overlap.
+        Dim visibleHeader As New Rectangle(candidate.Left, candidate.Top, Math.Max(1, candidate.Width), Math.Min(50, Math.Max(1, candidate.Height)))
+        Dim best As Screen = Nothing
+        Dim bestArea As Long = 0
+
+        For Each scr As Screen In Screen.AllScreens
+            Dim wa As Rectangle = scr.WorkingArea
+            Dim overlap As Rectangle = Rectangle.Intersect(wa, visibleHeader)
+            ' Overlaps under 80 x 20 are ignored. Among the rest, the largest area wins, and on a
+            ' tie the first screen is kept.
+            If overlap.Width >= 80 AndAlso overlap.Height >= 20 Then
+                ' Multiplying as Long avoids Integer overflow on very large overlaps.
+                Dim area As Long = CLng(overlap.Width) * CLng(overlap.Height)
+                If area > bestArea Then
+                    bestArea = area
+                    best = scr
+                End If
+            End If
+        Next
+
+        Return best
+    End Function
+End Class
+End Namespace
