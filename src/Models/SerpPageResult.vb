@@ -53,19 +53,19 @@ Namespace Models
             Get
                 ' Only exact levels 1 to 3 have their own counts; H4 headings appear only in
                 ' TotalHeadingCount.
-                Return Me.Headings.Count(Function(h) h.Level = 1)
+                Return Me.Headings.Where(Function(h) h.Level = 1).Count()
             End Get
         End Property
 
         Public ReadOnly Property H2Count As Integer
             Get
-                Return Me.Headings.Count(Function(h) h.Level = 2)
+                Return Me.Headings.Where(Function(h) h.Level = 2).Count()
             End Get
         End Property
 
         Public ReadOnly Property H3Count As Integer
             Get
-                Return Me.Headings.Count(Function(h) h.Level = 3)
+                Return Me.Headings.Where(Function(h) h.Level = 3).Count()
             End Get
         End Property
 

@@ -59,7 +59,7 @@ Namespace Services
 
             ' SecurityException is grouped with access denial because both lead to the same
             ' permission guidance.
-            If TypeOf ex Is UnauthorizedAccessException OrElse TypeOf ex Is Security.SecurityException Then
+            If TypeOf ex Is UnauthorizedAccessException OrElse TypeOf ex Is System.Security.SecurityException Then
                 Return "指定した場所への書き込み権限がないため保存できませんでした。" & vbCrLf & vbCrLf &
                        "■ 対処方法：" & vbCrLf &
                        "・ファイルが「読み取り専用」になっていないか確認してください。" & vbCrLf &
