@@ -692,6 +692,11 @@ Partial Public Class MainForm
         UpdateCommandAvailability()
     End Sub
 
+    Private Sub ApplyAnalysisProgress(info As AnalysisProgressInfo)
+        SetStatusProgress(info.Percent)
+        If Not String.IsNullOrEmpty(info.Message) Then SetFooterStatus(info.Message)
+    End Sub
+
     Private Sub SetStatusProgress(percent As Integer)
         ' Keeps the value within 0–100. For example, 120 becomes 100 and -5 becomes 0.
         Dim clamped = Math.Max(0, Math.Min(100, percent))

@@ -202,8 +202,8 @@ Partial Public Class MainForm
         If Not EnsureHasResults() Then Return
         Dim filePath = PromptSaveFile("一覧比較CSVの保存", "CSVファイル (*.csv)|*.csv", BuildSafeFileName("serp_comparison", "csv"))
         If String.IsNullOrEmpty(filePath) Then Return
-        ' The encoder writes a BOM, which marks the file as UTF-8 for the Japanese text.
-        ExecuteFileSave(filePath, Sub() File.WriteAllText(filePath, ExportService.BuildComparisonCsv(_currentResults), New UTF8Encoding(True)), "一覧比較CSVを保存しました：", "一覧比較CSVを保存しました。")
+        ' The service writes a BOM, which marks the file as UTF-8 for the Japanese text.
+        ExecuteFileSave(filePath, Sub() ExportService.SaveComparisonCsv(filePath, _currentResults), "一覧比較CSVを保存しました：", "一覧比較CSVを保存しました。")
     End Sub
 
     Private Sub CopyComparisonTsv()
@@ -216,7 +216,7 @@ Partial Public Class MainForm
         If Not EnsureHasResults() Then Return
         Dim filePath = PromptSaveFile("見出し構成CSVの保存", "CSVファイル (*.csv)|*.csv", BuildSafeFileName("serp_headings", "csv"))
         If String.IsNullOrEmpty(filePath) Then Return
-        ExecuteFileSave(filePath, Sub() File.WriteAllText(filePath, ExportService.BuildHeadingsCsv(_currentResults), New UTF8Encoding(True)), "見出し構成CSVを保存しました：", "見出し構成CSVを保存しました。")
+        ExecuteFileSave(filePath, Sub() ExportService.SaveHeadingsCsv(filePath, _currentResults), "見出し構成CSVを保存しました：", "見出し構成CSVを保存しました。")
     End Sub
 
     Private Sub CopyHeadingsMarkdown()
@@ -234,7 +234,7 @@ Partial Public Class MainForm
         End If
         Dim filePath = PromptSaveFile("頻出語ランキングCSVの保存", "CSVファイル (*.csv)|*.csv", BuildSafeFileName("serp_keywords_top50", "csv"))
         If String.IsNullOrEmpty(filePath) Then Return
-        ExecuteFileSave(filePath, Sub() File.WriteAllText(filePath, ExportService.BuildWordFrequencyCsv(_currentWordFreqs), New UTF8Encoding(True)), "頻出語ランキングCSVを保存しました：", "頻出語ランキングCSVを保存しました。")
+        ExecuteFileSave(filePath, Sub() ExportService.SaveWordFrequencyCsv(filePath, _currentWordFreqs), "頻出語ランキングCSVを保存しました：", "頻出語ランキングCSVを保存しました。")
     End Sub
 
     Private Sub CopyWordsTsv()

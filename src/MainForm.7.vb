@@ -297,7 +297,7 @@ Partial Public Class MainForm
                     items,
                     maxCount,
                     AddressOf resolver.ResolveAsync,
-                    Sub(done, total) SetAnalyzingProgress(
+                    Sub(done, total) ApplyAnalysisProgress(
                         New AnalysisProgressInfo(Math.Max(10, 15 + CInt(50 * done / Math.Max(total, 1))),
                                                  $"検索結果のリンク先URLを確認しています...（{done}/{total} 件完了）")),
                     _extractionCts.Token)
