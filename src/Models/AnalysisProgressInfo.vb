@@ -5,6 +5,18 @@ Namespace Models
     ''' </summary>
     Public Class AnalysisProgressInfo
 
+        ''' <summary>件数から進捗率を求める通知情報を作る。</summary>
+        Public Sub New()
+        End Sub
+
+        ''' <summary>件数によらず、指定した進捗率とメッセージを持つ通知情報を作る。</summary>
+        Public Sub New(percent As Integer, message As String)
+            _givenPercent = percent
+            Me.Message = If(message, String.Empty)
+        End Sub
+
+        Private ReadOnly _givenPercent As Integer?
+
         Public Property CompletedCount As Integer
 
         Public Property TotalCount As Integer
@@ -17,6 +29,9 @@ Namespace Models
 
         Public ReadOnly Property Percent As Integer
             Get
+                ' A percent given to the constructor is returned as given, ignoring the counts.
+                If _givenPercent.HasValue Then Return _givenPercent.Value
+
                 ' A zero or negative total returns 0 instead of dividing by zero.
                 If Me.TotalCount <= 0 Then
                     Return 0

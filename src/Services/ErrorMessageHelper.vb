@@ -239,6 +239,17 @@ Namespace Services
             Return info
         End Function
 
+        ''' <summary>ClassifyNetworkException がオフラインの可能性が高いと判定する場合の状態概要。</summary>
+        Private Shared ReadOnly OfflineStatusTexts As String() = {"オフライン", "接続不可（DNS）", "接続失敗", "プロキシエラー"}
+
+        ''' <summary>
+        ''' 取得に失敗したページのうち、HTTP応答がなく、その通信エラーがオフラインの可能性が高いと判定されたものかを返す。
+        ''' </summary>
+        Public Shared Function IsOfflineError(result As Models.SerpPageResult) As Boolean
+            If result Is Nothing OrElse result.IsSuccess OrElse result.HttpStatusCode <> 0 Then Return False
+            Return OfflineStatusTexts.Contains(result.StatusText)
+        End Function
+
         ''' <summary>例外とその内部例外をたどり、指定した型の最初の例外を返す。見つからなければ Nothing。</summary>
         Private Shared Function FindInnerException(Of T As Exception)(ex As Exception) As T
             ' The search walks from the outermost exception inward, so the outermost match wins. A
