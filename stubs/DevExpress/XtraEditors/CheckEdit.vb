@@ -1,0 +1,77 @@
+' Stand-in for DevExpress's WinForms controls, built on Windows Forms: CheckEdit on a CheckBox.
+Imports DevExpress.Utils
+Imports DevExpress.XtraEditors.Repository
+
+Namespace DevExpress.XtraEditors
+    Public Class CheckEdit
+        Inherits BaseEdit
+
+        Friend ReadOnly Box As CheckBox
+
+        Public Sub New()
+            Me.New(New RepositoryItemCheckEdit())
+        End Sub
+
+        Friend Sub New(properties As RepositoryItemCheckEdit)
+            MyBase.New(properties)
+            Box = New CheckBox() With {.UseMnemonic = False, .AutoEllipsis = True}
+            AddHandler Box.CheckedChanged, Sub(s, e)
+                                               If ShowingValue Then Return
+                                               SetValueFromUser(Box.Checked)
+                                               Me.Properties.RaiseCheckedChanged(Me, EventArgs.Empty)
+                                           End Sub
+            SetInner(Box)
+            Size = New Size(100, 20)
+        End Sub
+
+        Public Shadows ReadOnly Property Properties As RepositoryItemCheckEdit
+            Get
+                Return DirectCast(MyBase.Properties, RepositoryItemCheckEdit)
+            End Get
+        End Property
+
+        Public Property Checked As Boolean
+            Get
+                Return ToBoolean(EditValue)
+            End Get
+            Set(value As Boolean)
+                EditValue = value
+            End Set
+        End Property
+
+        Private Shared Function ToBoolean(value As Object) As Boolean
+            If value Is Nothing OrElse TypeOf value Is DBNull Then Return False
+            Try
+                Return Convert.ToBoolean(value)
+            Catch ex As FormatException
+                Return False
+            Catch ex As InvalidCastException
+                Return False
+            End Try
+        End Function
+
+        Friend Overrides Sub ShowEditValue()
+            If Box Is Nothing Then Return
+            Dim value = ToBoolean(EditValue)
+            If Box.Checked = value Then Return
+            Box.Checked = value
+            Properties.RaiseCheckedChanged(Me, EventArgs.Empty)
+        End Sub
+
+        Friend Overrides Sub ApplyProperties()
+            MyBase.ApplyProperties()
+            If Box Is Nothing Then Return
+            Box.Text = Properties.Caption
+            Box.AutoCheck = Not Properties.ReadOnly
+            Select Case Properties.GlyphAlignment
+                Case HorzAlignment.Far
+                    Box.CheckAlign = ContentAlignment.MiddleRight : Box.TextAlign = ContentAlignment.MiddleLeft
+                Case HorzAlignment.Center
+                    Box.CheckAlign = ContentAlignment.MiddleCenter
+                Case Else
+                    Box.CheckAlign = ContentAlignment.MiddleLeft : Box.TextAlign = ContentAlignment.MiddleLeft
+            End Select
+            If Properties.AutoWidth Then Width = Box.GetPreferredSize(Size.Empty).Width + 4
+        End Sub
+    End Class
+End Namespace
