@@ -42,9 +42,12 @@ Public NotInheritable Class FormLocationHelper
         End If
 
         ' A DeviceDpi above 96 is taken as it is. A value of exactly 96 may just be the default,
-        ' so the checks below look for the real DPI.
-        If form.DeviceDpi > 96 Then
-            Return form.DeviceDpi
+        ' so the checks below look for the real DPI. It is read late-bound: where Form has no
+        ' DeviceDpi (Mono) the read throws a catchable exception and counts as 0.
+        Dim deviceDpi As Integer = 0
+        Try : deviceDpi = CObj(form).DeviceDpi : Catch : End Try
+        If deviceDpi > 96 Then
+            Return deviceDpi
         End If
 
         If form.IsHandleCreated Then
@@ -69,8 +72,8 @@ Public NotInheritable Class FormLocationHelper
         End Try
 
         ' This is reached when every probe failed or reported less than 72.
-        If form.DeviceDpi > 0 Then
-            Return form.DeviceDpi
+        If deviceDpi > 0 Then
+            Return deviceDpi
         End If
         Return CInt(BaseDpi)
     End Function

@@ -71,7 +71,10 @@ Namespace DevExpress.XtraEditors
                 Case Else
                     Box.CheckAlign = ContentAlignment.MiddleLeft : Box.TextAlign = ContentAlignment.MiddleLeft
             End Select
-            If Properties.AutoWidth Then Width = Box.GetPreferredSize(Size.Empty).Width + 4
+            If Properties.AutoWidth Then
+                Dim caption = TextRenderer.MeasureText(Box.Text, Box.Font, New Size(Integer.MaxValue, Integer.MaxValue), TextFormatFlags.NoPrefix Or TextFormatFlags.SingleLine)
+                Size = New Size(caption.Width + 24, Math.Max(Height, caption.Height + 4))
+            End If
         End Sub
     End Class
 End Namespace

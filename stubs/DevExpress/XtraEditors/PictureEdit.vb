@@ -18,7 +18,7 @@ Namespace DevExpress.XtraEditors
 
         Friend Sub New(properties As RepositoryItemPictureEdit)
             MyBase.New(properties)
-            SetStyle(ControlStyles.AllPaintingInWmPaint Or ControlStyles.OptimizedDoubleBuffer Or ControlStyles.ResizeRedraw Or ControlStyles.UserPaint, True)
+            SetStyle(ControlStyles.AllPaintingInWmPaint Or ControlStyles.OptimizedDoubleBuffer Or ControlStyles.ResizeRedraw Or ControlStyles.UserPaint Or ControlStyles.SupportsTransparentBackColor, True)
             Size = New Size(100, 96)
         End Sub
 
@@ -46,6 +46,7 @@ Namespace DevExpress.XtraEditors
         End Sub
 
         Friend Overrides Sub ApplyProperties()
+            If Properties.Appearance.Options.UseBackColor Then BackColor = Properties.Appearance.BackColor
             Invalidate()
         End Sub
 
@@ -57,7 +58,6 @@ Namespace DevExpress.XtraEditors
         Protected Overrides Sub OnPaint(e As PaintEventArgs)
             MyBase.OnPaint(e)
             Dim g = e.Graphics
-            g.Clear(Properties.Appearance.GetBackColor(If(Parent IsNot Nothing, Parent.BackColor, BackColor)))
             Dim area = ClientRectangle
             If Properties.BorderStyle <> BorderStyles.NoBorder Then
                 ControlPaint.DrawBorder(g, area, SystemColors.ControlDark, ButtonBorderStyle.Solid)

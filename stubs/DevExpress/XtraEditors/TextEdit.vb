@@ -77,7 +77,11 @@ Namespace DevExpress.XtraEditors
             If _prompt Is Nothing Then Return
             Dim show = Box.TextLength = 0 AndAlso Not Box.Focused AndAlso Properties.NullValuePrompt.Length > 0
             If show Then
-                _prompt.Bounds = New Rectangle(Box.Left + 3, Box.Top + 2, Math.Max(0, Box.Width - 6), Math.Max(0, If(IsMultiline, Box.Height - 4, Box.Height - 4)))
+                ' The prompt stays clear of the box's scroll bars.
+                Dim bars = If(IsMultiline, Box.ScrollBars, ScrollBars.None)
+                Dim right = If(bars = ScrollBars.Vertical OrElse bars = ScrollBars.Both, SystemInformation.VerticalScrollBarWidth, 0)
+                Dim bottom = If(bars = ScrollBars.Horizontal OrElse bars = ScrollBars.Both, SystemInformation.HorizontalScrollBarHeight, 0)
+                _prompt.Bounds = New Rectangle(Box.Left + 3, Box.Top + 2, Math.Max(0, Box.Width - 6 - right), Math.Max(0, Box.Height - 4 - bottom))
                 _prompt.BringToFront()
             End If
             _prompt.Visible = show
