@@ -111,10 +111,7 @@ Namespace DevExpress.Utils
                 flags = flags Or TextFormatFlags.SingleLine
             End If
             If Options.UseTextOptions Then
-                Select Case TextOptions.Trimming
-                    Case Trimming.EllipsisCharacter, Trimming.EllipsisWord : flags = flags Or TextFormatFlags.EndEllipsis
-                    Case Trimming.EllipsisPath : flags = flags Or TextFormatFlags.PathEllipsis
-                End Select
+                If TextOptions.Trimming = Trimming.EllipsisCharacter Then flags = flags Or TextFormatFlags.EndEllipsis
             End If
             Return flags
         End Function

@@ -17,41 +17,25 @@ Namespace DevExpress.Utils
     Public Enum WordWrap
         [Default]
         Wrap
-        NoWrap
     End Enum
 
     Public Enum Trimming
         [Default]
         None
-        Character
-        Word
         EllipsisCharacter
-        EllipsisWord
-        EllipsisPath
     End Enum
 
     Public Enum FormatType
         None
         Numeric
-        DateTime
-        Custom
-    End Enum
-
-    Public Enum DefaultBoolean
-        [True]
-        [False]
-        [Default]
     End Enum
 
     Public Enum SvgImageColorizationMode
         [Default]
-        None
-        Full
     End Enum
 
     Public Enum ToolTipType
         [Default]
         Standard
-        SuperTip
     End Enum
 End Namespace

@@ -1,10 +1,9 @@
 ' Stand-in for DevExpress's WinForms controls, built on Windows Forms: the image shown by a button or item,
-' either a bitmap or an SVG image drawn at SvgImageSize.
+' an SVG image drawn at SvgImageSize.
 Imports DevExpress.Utils.Svg
 
 Namespace DevExpress.Utils
     Public Class ImageOptions
-        Private _image As Image
         Private _svgImage As SvgImage
         Private _svgImageSize As Size = Size.Empty
         Private _colorization As SvgImageColorizationMode
@@ -17,15 +16,6 @@ Namespace DevExpress.Utils
             _rendered = Nothing
             RaiseEvent Changed(Me, EventArgs.Empty)
         End Sub
-
-        Public Property Image As Image
-            Get
-                Return _image
-            End Get
-            Set(value As Image)
-                _image = value : OnChanged()
-            End Set
-        End Property
 
         Public Property SvgImage As SvgImage
             Get
@@ -60,9 +50,8 @@ Namespace DevExpress.Utils
             End Get
         End Property
 
-        ''' <summary>The image to draw: the bitmap, else the SVG drawn at SvgImageSize (16 x 16 when unset), else Nothing.</summary>
+        ''' <summary>The image to draw: the SVG drawn at SvgImageSize (16 x 16 when unset), else Nothing.</summary>
         Friend Function GetImage() As Image
-            If _image IsNot Nothing Then Return _image
             If _svgImage Is Nothing Then Return Nothing
             If _rendered Is Nothing Then
                 Dim sz = If(_svgImageSize.Width > 0 AndAlso _svgImageSize.Height > 0, _svgImageSize, New Size(16, 16))

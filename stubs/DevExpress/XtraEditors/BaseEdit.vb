@@ -12,6 +12,9 @@ Namespace DevExpress.XtraEditors
         Private _showing As Boolean
 
         Friend Sub New(properties As RepositoryItem)
+            ' Focus and tab stops belong to the hosted control, so Shift+Tab never lands on this host.
+            SetStyle(ControlStyles.Selectable, False)
+            TabStop = False
             _properties = properties
             AddHandler properties.PropertiesChanged, AddressOf Properties_Changed
         End Sub
@@ -106,6 +109,12 @@ Namespace DevExpress.XtraEditors
 
         Private Function Translate(e As MouseEventArgs) As MouseEventArgs
             Return New MouseEventArgs(e.Button, e.Clicks, e.X + _inner.Left, e.Y + _inner.Top, e.Delta)
+        End Function
+
+        ''' <summary>Moves the keyboard focus into the hosted control.</summary>
+        Public Shadows Function Focus() As Boolean
+            If _inner IsNot Nothing AndAlso _inner.CanFocus Then Return _inner.Focus()
+            Return MyBase.Focus()
         End Function
 
         Protected Overrides Sub OnGotFocus(e As EventArgs)

@@ -20,8 +20,8 @@ Namespace DevExpress.XtraEditors
                                                SetValueFromUser(Box.Checked)
                                                Me.Properties.RaiseCheckedChanged(Me, EventArgs.Empty)
                                            End Sub
-            SetInner(Box)
             Size = New Size(100, 20)
+            SetInner(Box)
         End Sub
 
         Public Shadows ReadOnly Property Properties As RepositoryItemCheckEdit

@@ -25,8 +25,8 @@ Namespace DevExpress.XtraEditors
                                             If _filling OrElse ShowingValue OrElse Box.DropDownStyle = ComboBoxStyle.DropDownList Then Return
                                             If Box.SelectedIndex < 0 Then SetValueFromUser(Box.Text)
                                         End Sub
-            SetInner(Box, False)
             Size = New Size(100, Box.PreferredHeight)
+            SetInner(Box, False)
         End Sub
 
         Public Shadows ReadOnly Property Properties As RepositoryItemComboBox

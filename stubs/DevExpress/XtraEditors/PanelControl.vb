@@ -12,7 +12,7 @@ Namespace DevExpress.XtraEditors
             MyBase.BorderStyle = Windows.Forms.BorderStyle.FixedSingle
         End Sub
 
-        ''' <summary>Default and Simple draw a thin border; NoBorder draws none.</summary>
+        ''' <summary>Default draws a thin border; NoBorder draws none.</summary>
         Public Shadows Property BorderStyle As BorderStyles
             Get
                 Return _borderStyle

@@ -67,15 +67,13 @@ Namespace DevExpress.XtraEditors
             If img Is Nothing AndAlso _svgImage IsNot Nothing Then
                 If _rendered Is Nothing Then
                     Dim side = Math.Max(1, Math.Min(area.Width, area.Height))
-                    _rendered = _svgImage.Render(If(Properties.SizeMode = PictureSizeMode.Stretch, area.Size, New Size(side, side)))
+                    _rendered = _svgImage.Render(New Size(side, side))
                 End If
                 img = _rendered
             End If
             If img Is Nothing Then Return
             Dim dest As Rectangle
             Select Case Properties.SizeMode
-                Case PictureSizeMode.Stretch
-                    dest = area
                 Case PictureSizeMode.Zoom
                     Dim scale = Math.Min(area.Width / CDbl(img.Width), area.Height / CDbl(img.Height))
                     Dim w = CInt(img.Width * scale), h = CInt(img.Height * scale)

@@ -6,9 +6,6 @@ Namespace DevExpress.XtraEditors
     Public Enum ImageAlignToText
         [Default]
         LeftCenter
-        RightCenter
-        TopCenter
-        BottomCenter
     End Enum
 
     Public Class SimpleButtonImageOptions
@@ -104,12 +101,7 @@ Namespace DevExpress.XtraEditors
         ''' <summary>The caption is drawn by Button itself, the image beside it with the indent as the gap.</summary>
         Private Sub ApplyImage()
             Image = ImageOptions.GetImage()
-            Select Case ImageOptions.ImageToTextAlignment
-                Case ImageAlignToText.RightCenter : TextImageRelation = TextImageRelation.TextBeforeImage
-                Case ImageAlignToText.TopCenter : TextImageRelation = TextImageRelation.ImageAboveText
-                Case ImageAlignToText.BottomCenter : TextImageRelation = TextImageRelation.TextAboveImage
-                Case Else : TextImageRelation = If(Image Is Nothing, TextImageRelation.Overlay, TextImageRelation.ImageBeforeText)
-            End Select
+            TextImageRelation = If(Image Is Nothing, TextImageRelation.Overlay, TextImageRelation.ImageBeforeText)
             Padding = If(Image Is Nothing, Padding.Empty, New Padding(0, 0, ImageOptions.ImageToTextIndent, 0))
         End Sub
 
@@ -120,13 +112,8 @@ Namespace DevExpress.XtraEditors
             Dim width = text.Width + 12
             Dim height = text.Height + 8
             If img IsNot Nothing Then
-                If TextImageRelation = TextImageRelation.ImageAboveText OrElse TextImageRelation = TextImageRelation.TextAboveImage Then
-                    height += img.Height + ImageOptions.ImageToTextIndent
-                    width = Math.Max(width, img.Width + 12)
-                Else
-                    width += img.Width + ImageOptions.ImageToTextIndent
-                    height = Math.Max(height, img.Height + 8)
-                End If
+                width += img.Width + ImageOptions.ImageToTextIndent
+                height = Math.Max(height, img.Height + 8)
             End If
             Return New Size(width, height)
         End Function

@@ -15,8 +15,8 @@ Namespace DevExpress.XtraEditors
             MyBase.New(properties)
             Box = New NumericUpDown() With {.Minimum = Decimal.MinValue, .Maximum = Decimal.MaxValue}
             AddHandler Box.ValueChanged, Sub(s, e) SetValueFromUser(Box.Value)
-            SetInner(Box, False)
             Size = New Size(100, Box.PreferredHeight)
+            SetInner(Box, False)
         End Sub
 
         Public Shadows ReadOnly Property Properties As RepositoryItemSpinEdit

@@ -26,8 +26,8 @@ Namespace DevExpress.XtraEditors
             AddHandler Box.GotFocus, Sub(s, e) UpdatePrompt()
             AddHandler Box.LostFocus, Sub(s, e) UpdatePrompt()
             Controls.Add(_prompt)
-            SetInner(Box, IsMultiline)
             Size = New Size(100, Box.PreferredHeight)
+            SetInner(Box, IsMultiline)
         End Sub
 
         Public Shadows ReadOnly Property Properties As RepositoryItemTextEdit
@@ -95,15 +95,6 @@ Namespace DevExpress.XtraEditors
             End If
             UpdatePrompt()
         End Sub
-
-        Public Property SelectionStart As Integer
-            Get
-                Return Box.SelectionStart
-            End Get
-            Set(value As Integer)
-                Box.SelectionStart = value
-            End Set
-        End Property
 
         Public Property SelectionLength As Integer
             Get

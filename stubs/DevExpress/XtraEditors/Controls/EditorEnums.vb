@@ -4,7 +4,6 @@ Namespace DevExpress.XtraEditors.Controls
     Public Enum BorderStyles
         [Default]
         NoBorder
-        Simple
     End Enum
 
     Public Enum TextEditStyles
@@ -15,23 +14,17 @@ Namespace DevExpress.XtraEditors.Controls
 
     Public Enum PictureSizeMode
         Clip
-        Stretch
         Zoom
     End Enum
 
     Public Enum ButtonPredefines
         Combo
-        SpinUp
-        SpinDown
     End Enum
 
     ''' <summary>A button drawn at the edge of an editor (the drop-down arrow of a combo box, the arrows of a spin editor).</summary>
     Public Class EditorButton
         Public Sub New(kind As ButtonPredefines)
-            Me.Kind = kind
         End Sub
-
-        Public ReadOnly Property Kind As ButtonPredefines
     End Class
 
     Public Class EditorButtonCollection

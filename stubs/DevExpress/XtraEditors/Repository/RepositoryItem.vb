@@ -45,10 +45,10 @@ Namespace DevExpress.XtraEditors.Repository
             Return New BaseEdit(Me)
         End Function
 
-        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        Private Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
 
-        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        Private Sub EndInit() Implements ISupportInitialize.EndInit
             OnPropertiesChanged()
         End Sub
     End Class
