@@ -45,11 +45,10 @@ Namespace DevExpress.Data
             Dock = DockStyle.Top
             Padding = New Padding(4)
             Visible = False
-            Box.Dock = DockStyle.Fill
+            Box.Dock = DockStyle.Top
             Box.Properties.NullValuePromptShowForEmptyValue = True
             Controls.Add(Box)
             Height = Box.Height + Padding.Vertical
-            AddHandler Box.SizeChanged, Sub(s, e) Height = Box.Height + Padding.Vertical
         End Sub
 
         Friend ReadOnly Property FindText As String

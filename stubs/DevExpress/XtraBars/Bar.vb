@@ -1,5 +1,7 @@
 ' Stand-in for DevExpress's WinForms controls, built on Windows Forms: a bar (main menu, tool bar, status bar
 ' or standalone bar), its options, and the dock controls the bar manager puts the bars in.
+Imports DevExpress.XtraEditors
+
 Namespace DevExpress.XtraBars
     Public Enum BarDockStyle
         None
@@ -36,6 +38,7 @@ Namespace DevExpress.XtraBars
                 Case Else
                     strip = New ToolStrip()
             End Select
+            strip.Font = WindowsFormsSettings.DefaultFont
             strip.Name = BarName
             strip.Text = Text
             strip.GripStyle = If(OptionsBar.DrawDragBorder, ToolStripGripStyle.Visible, ToolStripGripStyle.Hidden)

@@ -180,6 +180,30 @@ Namespace DevExpress.XtraBars
             ApplyAppearance(el, ItemAppearance.Normal)
         End Sub
 
+        ''' <summary>Whether a link in this place takes the width the other links of its strip leave.</summary>
+        Friend Overridable Function FillsWidth(place As LinkPlace) As Boolean
+            Return False
+        End Function
+
+        Friend Overridable ReadOnly Property FillMinWidth As Integer
+            Get
+                Return 0
+            End Get
+        End Property
+
+        ''' <summary>Widens a filling link to the room its strip leaves.</summary>
+        Friend Sub FillWidth(link As BarItemLink, strip As ToolStrip)
+            Dim el = link.Main
+            el.AutoSize = False
+            Dim used = 0
+            For Each it As ToolStripItem In strip.Items
+                If it Is el OrElse Not it.Available Then Continue For
+                used += If(it.AutoSize, it.GetPreferredSize(Size.Empty).Width, it.Width) + it.Margin.Horizontal
+            Next
+            Dim width = Math.Max(FillMinWidth, strip.DisplayRectangle.Width - used - el.Margin.Horizontal - 4)
+            If el.Width <> width Then el.Width = width
+        End Sub
+
         Friend Overridable Function GetDisplayStyle(place As LinkPlace, hasImage As Boolean) As ToolStripItemDisplayStyle
             If Not hasImage OrElse place = LinkPlace.MenuBar Then Return ToolStripItemDisplayStyle.Text
             If place = LinkPlace.Menu Then Return ToolStripItemDisplayStyle.ImageAndText
@@ -223,6 +247,7 @@ Namespace DevExpress.XtraBars
             Else
                 el = New ToolStripDropDownButton()
             End If
+            el.DropDown.Font = WindowsFormsSettings.DefaultFont
             BarManager.AddLinks(el.DropDown, el.DropDownItems, LinksPersistInfo, LinkPlace.Menu)
             Return el
         End Function
@@ -262,13 +287,16 @@ Namespace DevExpress.XtraBars
             MyBase.UpdateMain(link)
             Dim label = TryCast(link.Main, ToolStripStatusLabel)
             If label IsNot Nothing Then
-                label.Spring = _autoSize = BarStaticItemSize.Spring
                 label.BorderSides = If(_border = BorderStyles.NoBorder, ToolStripStatusLabelBorderSides.None, ToolStripStatusLabelBorderSides.All)
             End If
         End Sub
 
         Friend Overrides Function GetDisplayStyle(place As LinkPlace, hasImage As Boolean) As ToolStripItemDisplayStyle
             Return If(hasImage, ToolStripItemDisplayStyle.ImageAndText, ToolStripItemDisplayStyle.Text)
+        End Function
+
+        Friend Overrides Function FillsWidth(place As LinkPlace) As Boolean
+            Return place = LinkPlace.StatusBar AndAlso _autoSize = BarStaticItemSize.Spring
         End Function
     End Class
 
@@ -356,25 +384,27 @@ Namespace DevExpress.XtraBars
             Dim host = TryCast(link.Main, ToolStripControlHost)
             If host Is Nothing Then Return
             If Not _autoFillWidth OrElse link.Place <> LinkPlace.ToolBar Then host.Width = _editWidth
-            host.Alignment = If(Alignment = BarItemLinkAlignment.Right, ToolStripItemAlignment.Right, ToolStripItemAlignment.Left)
-            link.CaptionLabel.Alignment = host.Alignment
+            If link.Place = LinkPlace.ToolBar Then
+                host.Alignment = If(Alignment = BarItemLinkAlignment.Right, ToolStripItemAlignment.Right, ToolStripItemAlignment.Left)
+                link.CaptionLabel.Alignment = host.Alignment
+            End If
+            ' Mono's ToolStripControlHost leaves a hidden host's control on screen, so it is hidden too.
+            link.Editor.Visible = host.Available
             link.Editor.TabStop = _canOpenEdit
             Dim tips = If(Manager IsNot Nothing AndAlso Manager.ToolTipController IsNot Nothing, Manager.ToolTipController, ToolTipController.DefaultController)
             tips.SetToolTip(link.Editor, Hint)
             If link.Editor.Inner IsNot Nothing Then tips.SetToolTip(link.Editor.Inner, Hint)
         End Sub
 
-        ''' <summary>Widens an AutoFillWidth editor to the room its tool bar leaves.</summary>
-        Friend Sub FillWidth(link As BarItemLink, strip As ToolStrip)
-            Dim host = link.Main
-            Dim used = 0
-            For Each it As ToolStripItem In strip.Items
-                If it Is host OrElse Not it.Available Then Continue For
-                used += If(it.AutoSize, it.GetPreferredSize(Size.Empty).Width, it.Width) + it.Margin.Horizontal
-            Next
-            Dim width = Math.Max(_minWidth, strip.DisplayRectangle.Width - used - host.Margin.Horizontal - 4)
-            If host.Width <> width Then host.Width = width
-        End Sub
+        Friend Overrides Function FillsWidth(place As LinkPlace) As Boolean
+            Return place = LinkPlace.ToolBar AndAlso _autoFillWidth
+        End Function
+
+        Friend Overrides ReadOnly Property FillMinWidth As Integer
+            Get
+                Return _minWidth
+            End Get
+        End Property
     End Class
 
     ''' <summary>One place an item stands in: its ToolStrip elements (a group separator, an editor's caption, the item).</summary>

@@ -86,9 +86,9 @@ Namespace DevExpress.XtraBars
                 Else
                     target.AddRange(link.Elements.ToArray())
                 End If
-                Dim edit = TryCast(info.Item, BarEditItem)
-                If edit IsNot Nothing AndAlso edit.AutoFillWidth AndAlso place = LinkPlace.ToolBar Then
-                    AddHandler strip.Layout, Sub(s, e) edit.FillWidth(link, strip)
+                If info.Item.FillsWidth(place) Then
+                    Dim item = info.Item
+                    AddHandler strip.Layout, Sub(s, e) item.FillWidth(link, strip)
                 End If
             Next
             rightAligned.Reverse()

@@ -1,5 +1,7 @@
 ' Stand-in for DevExpress's WinForms controls, built on Windows Forms: a popup menu of bar item links, shown
 ' as a ContextMenuStrip, with BeforePopup raised (and able to cancel) each time it is about to open.
+Imports DevExpress.XtraEditors
+
 Namespace DevExpress.XtraBars
     Public Class PopupMenu
         Inherits Component
@@ -10,6 +12,7 @@ Namespace DevExpress.XtraBars
 
         Public Sub New()
             _strip.ShowItemToolTips = True
+            _strip.Font = WindowsFormsSettings.DefaultFont
             AddHandler _strip.Opening, Sub(s, e) RaiseEvent BeforePopup(Me, e)
         End Sub
 
