@@ -13,13 +13,9 @@ Namespace DevExpress.XtraBars
         Private _built As Boolean
         Private _highlighted As BarItemLink
 
-        Public Sub New()
+        Public Sub New(container As IContainer)
             Bars = New BarCollection()
             Items = New BarItemCollection(Me)
-        End Sub
-
-        Public Sub New(container As IContainer)
-            Me.New()
             If container IsNot Nothing Then container.Add(Me)
         End Sub
 

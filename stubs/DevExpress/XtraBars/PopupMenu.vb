@@ -10,14 +10,10 @@ Namespace DevExpress.XtraBars
         Private ReadOnly _strip As New ContextMenuStrip()
         Private _built As Boolean
 
-        Public Sub New()
+        Public Sub New(container As IContainer)
             _strip.ShowItemToolTips = True
             _strip.Font = WindowsFormsSettings.DefaultFont
             AddHandler _strip.Opening, Sub(s, e) RaiseEvent BeforePopup(Me, e)
-        End Sub
-
-        Public Sub New(container As IContainer)
-            Me.New()
             If container IsNot Nothing Then container.Add(Me)
         End Sub
 

@@ -348,7 +348,7 @@ Namespace DevExpress.XtraGrid.Columns
         End Sub
 
         Public Property FieldName As String = ""
-        Public Property Caption As String = ""
+        Friend Caption As String = ""
         Public ReadOnly Property AppearanceCell As New AppearanceObject()
         Public ReadOnly Property DisplayFormat As New FormatInfo()
 
