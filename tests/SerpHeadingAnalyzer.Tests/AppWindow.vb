@@ -52,6 +52,13 @@ Public NotInheritable Class AppWindow
         Return CType(If(p IsNot Nothing, p.GetValue(Form), GetType(MainForm).GetField(name, Members).GetValue(Form)), T)
     End Function
 
+    ''' <summary>Puts the URLs in the pasted list, runs 貼り付けたURLリストを一括解析 and waits for its end.</summary>
+    Public Async Function AnalyzePastedAsync(ParamArray urls As String()) As Task
+        [Get](Of DevExpress.XtraEditors.MemoEdit)("txtManualUrls").Text = String.Join(vbCrLf, urls)
+        Click("bbiAnalyzeManualUrls")
+        Await WaitUntilAsync(Function() Footer.StartsWith("解析完了"))
+    End Function
+
     ''' <summary>Clicks the bar item where it stands (menu, tool bar, tab bar or context menu); it must be enabled.</summary>
     Public Sub Click(itemName As String)
         Dim item = [Get](Of BarItem)(itemName)
@@ -101,6 +108,14 @@ Public NotInheritable Class AppWindow
         Dim result = box.Text & vbLf & CStr(text)
         box.Close()
         Return result
+    End Function
+
+    ''' <summary>Fills a save-file dialog's file name with a full path and presses its Save button.</summary>
+    Public Shared Function SaveAs(dialog As Form, filePath As String) As String
+        Dim all = dialog.Controls.Cast(Of Control)().ToList()
+        all.OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = filePath
+        all.OfType(Of Button)().First(Function(b) b.Text = "Save").PerformClick()
+        Return filePath
     End Function
 
     ''' <summary>Waits, with the message loop running, until the condition holds.</summary>
