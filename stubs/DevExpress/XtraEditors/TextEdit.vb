@@ -27,7 +27,7 @@ Namespace DevExpress.XtraEditors
             AddHandler Box.LostFocus, Sub(s, e) UpdatePrompt()
             Controls.Add(_prompt)
             Size = New Size(100, Box.PreferredHeight)
-            SetInner(Box, IsMultiline)
+            SetInner(Box, False)
         End Sub
 
         Public Shadows ReadOnly Property Properties As RepositoryItemTextEdit
@@ -77,11 +77,12 @@ Namespace DevExpress.XtraEditors
             If _prompt Is Nothing Then Return
             Dim show = Box.TextLength = 0 AndAlso Not Box.Focused AndAlso Properties.NullValuePrompt.Length > 0
             If show Then
-                ' The prompt stays clear of the box's scroll bars.
+                ' The prompt stays clear of the box's scroll bars and fills the box inside its border: Mono's Label
+                ' draws no line of Japanese text that it cannot show whole.
                 Dim bars = If(IsMultiline, Box.ScrollBars, ScrollBars.None)
                 Dim right = If(bars = ScrollBars.Vertical OrElse bars = ScrollBars.Both, SystemInformation.VerticalScrollBarWidth, 0)
                 Dim bottom = If(bars = ScrollBars.Horizontal OrElse bars = ScrollBars.Both, SystemInformation.HorizontalScrollBarHeight, 0)
-                _prompt.Bounds = New Rectangle(Box.Left + 3, Box.Top + 2, Math.Max(0, Box.Width - 6 - right), Math.Max(0, Box.Height - 4 - bottom))
+                _prompt.Bounds = New Rectangle(Box.Left + 3, Box.Top + 1, Math.Max(0, Box.Width - 6 - right), Math.Max(0, Box.Height - 2 - bottom))
                 _prompt.BringToFront()
             End If
             _prompt.Visible = show
@@ -90,7 +91,10 @@ Namespace DevExpress.XtraEditors
         Protected Overrides Sub OnLayout(e As LayoutEventArgs)
             MyBase.OnLayout(e)
             If Box Is Nothing Then Return
-            If Not IsMultiline Then
+            ' Set, not docked: Mono's TextBox takes back its last set height when its handle is created.
+            If IsMultiline Then
+                Box.Bounds = ClientRectangle
+            Else
                 Box.SetBounds(0, Math.Max(0, (ClientSize.Height - Box.Height) \ 2), ClientSize.Width, Box.Height)
             End If
             UpdatePrompt()
