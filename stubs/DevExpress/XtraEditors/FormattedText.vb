@@ -6,7 +6,7 @@ Imports System.Text.RegularExpressions
 Namespace DevExpress.XtraEditors
     Friend NotInheritable Class FormattedText
         Private Shared ReadOnly TagPattern As New Regex("<(/?)(b|i|u|color|href|br)(?:\s*=\s*([^>]*))?\s*/?>", RegexOptions.IgnoreCase)
-        ''' <summary>Bold, italic and underlined variants of the fonts in use, made once each.</summary>
+        ''' <summary>Bold and italic variants of the fonts in use, made once each.</summary>
         Private Shared ReadOnly StyledFonts As New Dictionary(Of String, Font)()
         Private Shared ReadOnly TokenPattern As New Regex("\r\n|\n|[ \t]+|[\x21-\x7E]+|.", RegexOptions.Singleline)
 
@@ -16,6 +16,7 @@ Namespace DevExpress.XtraEditors
             Public Font As Font
             Public Color As Color
             Public Href As String
+            Public Underline As Boolean
             Public Bounds As RectangleF
         End Class
 
@@ -106,7 +107,6 @@ Namespace DevExpress.XtraEditors
                               Dim style = baseFont.Style
                               If r.Bold Then style = style Or FontStyle.Bold
                               If r.Italic Then style = style Or FontStyle.Italic
-                              If r.Underline OrElse r.Href IsNot Nothing Then style = style Or FontStyle.Underline
                               If style = baseFont.Style Then Return baseFont
                               Dim key = baseFont.Name & "|" & baseFont.Size & "|" & CInt(baseFont.Unit) & "|" & CInt(style)
                               SyncLock StyledFonts
@@ -152,7 +152,7 @@ Namespace DevExpress.XtraEditors
                                 While n < tok.Length AndAlso measure(tok.Substring(0, n + 1), f) <= limit
                                     n += 1
                                 End While
-                                line.Add(New Piece With {.Text = tok.Substring(0, n), .Font = f, .Color = r.Color, .Href = r.Href,
+                                line.Add(New Piece With {.Text = tok.Substring(0, n), .Font = f, .Color = r.Color, .Href = r.Href, .Underline = r.Underline OrElse r.Href IsNot Nothing,
                                                          .Bounds = New RectangleF(0, 0, measure(tok.Substring(0, n), f), tall(tok.Substring(0, n), f))})
                                 newLine()
                                 tok = tok.Substring(n)
@@ -169,7 +169,7 @@ Namespace DevExpress.XtraEditors
                             cut = True
                         End If
                     End If
-                    line.Add(New Piece With {.Text = tok, .Font = f, .Color = r.Color, .Href = r.Href, .Bounds = New RectangleF(x, 0, w, tall(tok, f))})
+                    line.Add(New Piece With {.Text = tok, .Font = f, .Color = r.Color, .Href = r.Href, .Underline = r.Underline OrElse r.Href IsNot Nothing, .Bounds = New RectangleF(x, 0, w, tall(tok, f))})
                     x += w
                 Next
             Next
@@ -209,6 +209,8 @@ Namespace DevExpress.XtraEditors
                 Dim c = If(Not p.Color.IsEmpty, p.Color, If(p.Href IsNot Nothing, linkColor, foreColor))
                 Using b As New SolidBrush(c)
                     g.DrawString(p.Text, p.Font, b, p.Bounds.X + origin.X, p.Bounds.Y + origin.Y, fmt)
+                    ' Underlines are drawn here: Mono's font underline misses Latin text and sits apart under Japanese.
+                    If p.Underline Then g.FillRectangle(b, p.Bounds.X + origin.X, p.Bounds.Bottom + origin.Y - 2, p.Bounds.Width, 1)
                 End Using
             Next
         End Sub
