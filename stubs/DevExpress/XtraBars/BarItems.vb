@@ -159,11 +159,15 @@ Namespace DevExpress.XtraBars
 
         Private Sub UpdateLink(link As BarItemLink)
             Dim shown = _visibility = BarItemVisibility.Always
+            Dim relayout = False
             For Each el In link.Elements
+                relayout = relayout OrElse el.Available <> shown
                 el.Available = shown
                 el.Enabled = _enabled
             Next
             UpdateMain(link)
+            ' Mono does not lay out the strip again when an item hidden at its last layout is shown.
+            If relayout AndAlso link.Main.Owner IsNot Nothing Then link.Main.Owner.PerformLayout()
         End Sub
 
         ''' <summary>Shows the caption, hint, image and appearance on the link's main element.</summary>

@@ -130,6 +130,8 @@ Namespace DevExpress.XtraEditors
         Protected Overrides Sub OnContextMenuStripChanged(e As EventArgs)
             MyBase.OnContextMenuStripChanged(e)
             If _inner IsNot Nothing Then _inner.ContextMenuStrip = ContextMenuStrip
+            ' Mono's text box has a menu of its own, which would open instead of the strip.
+            If _inner IsNot Nothing AndAlso ContextMenuStrip IsNot Nothing Then _inner.ContextMenu = Nothing
         End Sub
 
         Protected Overrides Sub Dispose(disposing As Boolean)

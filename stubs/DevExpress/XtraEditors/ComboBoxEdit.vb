@@ -89,9 +89,14 @@ Namespace DevExpress.XtraEditors
             Try
                 Box.DropDownStyle = If(Properties.TextEditStyle = TextEditStyles.Standard, ComboBoxStyle.DropDown, ComboBoxStyle.DropDownList)
                 Box.Items.Clear()
+                ' Mono's drop-down list draws no text in a row lower than the item's line (Japanese comes
+                ' from a taller fallback font), so the rows are made as tall as the tallest item.
+                Dim rowHeight = Box.ItemHeight
                 For Each item In Properties.Items
                     Box.Items.Add(item)
+                    rowHeight = Math.Max(rowHeight, TextRenderer.MeasureText(Convert.ToString(item), Box.Font).Height)
                 Next
+                Box.ItemHeight = rowHeight
                 Box.Enabled = Not Properties.ReadOnly
             Finally
                 _filling = False
