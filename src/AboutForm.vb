@@ -38,6 +38,8 @@ Public Class AboutForm
             Dim startInfo As New ProcessStartInfo(url) With {
                 .UseShellExecute = True
             }
+            ' Mono on Linux looks up xdg-open for a URL but never runs it ("file not found"), so it is named there.
+            If Environment.OSVersion.Platform = PlatformID.Unix Then startInfo = New ProcessStartInfo("xdg-open", """" & url & """")
 
             ' Process.Start may return Nothing when an already running browser takes the URL;
             ' Using then disposes nothing.

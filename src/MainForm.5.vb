@@ -357,6 +357,8 @@ Partial Public Class MainForm
             Dim startInfo As New ProcessStartInfo(url) With {
                 .UseShellExecute = True
             }
+            ' Mono on Linux looks up xdg-open for a URL but never runs it ("file not found"), so it is named there.
+            If Environment.OSVersion.Platform = PlatformID.Unix Then startInfo = New ProcessStartInfo("xdg-open", """" & url & """")
             ' Using only releases the process handle; the browser keeps running. Process.Start can
             ' return Nothing when no new process is started, and Using accepts that.
             Using Process.Start(startInfo)
