@@ -102,7 +102,7 @@ Public Class SettingsAndHelpJobsTests
     Public Sub HelpAndAboutLinks_HandTheUrlToTheOpener_OrShowTheProgramsMessageWithoutOne()
         Dim bin = AppWindow.NewTempFolder(), log = Path.Combine(bin, "opened.log"), opener = Path.Combine(bin, "xdg-open")
         File.WriteAllText(opener, $"#!/bin/sh{vbLf}echo ""$1"" >> '{log}'{vbLf}")
-        Process.Start("chmod", $"+x '{opener}'").WaitForExit()
+        Process.Start("chmod", $"+x '{opener}'").WaitForExit(10000)
         Dim oldPath = Environment.GetEnvironmentVariable("PATH")
         Environment.SetEnvironmentVariable("PATH", bin & ":" & oldPath)
         Try
