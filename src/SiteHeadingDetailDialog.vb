@@ -265,6 +265,8 @@ Public Class SiteHeadingDetailDialog
            (pUri.Scheme <> Uri.UriSchemeHttp AndAlso pUri.Scheme <> Uri.UriSchemeHttps) Then Return
         Try
             Dim pInfo As New ProcessStartInfo(_page.Url) With {.UseShellExecute = True}
+            ' Mono on Linux looks up xdg-open for a URL but never runs it ("file not found"), so it is named there.
+            If Environment.OSVersion.Platform = PlatformID.Unix Then pInfo = New ProcessStartInfo("xdg-open", """" & _page.Url & """")
             ' Process.Start can return Nothing when no new process is created. Using accepts
             ' that and otherwise releases the handle at once.
             Using Process.Start(pInfo)

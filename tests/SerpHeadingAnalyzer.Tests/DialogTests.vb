@@ -126,6 +126,9 @@ Public Class DialogTests
                                  Assert.Equal(String.Join(Environment.NewLine, "## 2位：見出しの付け方（12,345文字）", "- URL: https://www.example.com/a",
                                               "- [H1] はじめに", "  - [H2] 基本", "    - [H3] 手順A", "    - [H3] 手順B", "  - [H2] まとめ", "", ""), Clipboard.GetText())
                                  Assert.Equal("見出し構成をMarkdown形式でコピーしました。", Ctl(Of LabelControl)(dlg, "lblCopyFeedback").Text)
+                                 Assert.Equal(page.Url, ComparisonTableJobsTests.OpenWithFakeOpener(Sub() Ctl(Of SimpleButton)(dlg, "btnOpenBrowser").PerformClick()))
+                                 Ctl(Of SimpleButton)(dlg, "btnCopyUrl").PerformClick()
+                                 Assert.Equal(page.Url, Clipboard.GetText())
                              End Sub)
                          End Using
                          For Each other In {failed, New SerpPageResult With {.IsSuccess = True, .Url = "https://e.example/"}}

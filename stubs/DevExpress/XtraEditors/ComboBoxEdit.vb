@@ -85,8 +85,6 @@ Namespace DevExpress.XtraEditors
         Friend Overrides Sub ApplyProperties()
             MyBase.ApplyProperties()
             If Box Is Nothing Then Return
-            ' Mono draws nothing of a drop-down item whose text (in the Japanese fallback font) is taller than the item.
-            Box.ItemHeight = TextRenderer.MeasureText("あ", Box.Font).Height + 2
             _filling = True
             Try
                 Box.DropDownStyle = If(Properties.TextEditStyle = TextEditStyles.Standard, ComboBoxStyle.DropDown, ComboBoxStyle.DropDownList)
