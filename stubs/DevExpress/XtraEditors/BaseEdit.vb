@@ -34,6 +34,8 @@ Namespace DevExpress.XtraEditors
                 If Object.Equals(_editValue, value) Then Return
                 _editValue = value
                 _showing = True
+                ' Mono's multiline TextBox throws when its text is replaced while all of it is selected and scrolled.
+                If TypeOf _inner Is TextBoxBase Then DirectCast(_inner, TextBoxBase).SelectionLength = 0
                 Try
                     ShowEditValue()
                 Finally
@@ -129,7 +131,10 @@ Namespace DevExpress.XtraEditors
 
         Protected Overrides Sub OnContextMenuStripChanged(e As EventArgs)
             MyBase.OnContextMenuStripChanged(e)
-            If _inner IsNot Nothing Then _inner.ContextMenuStrip = ContextMenuStrip
+            If _inner Is Nothing Then Return
+            ' Mono's TextBox has its own built-in ContextMenu, which would open instead of the strip.
+            If ContextMenuStrip IsNot Nothing Then _inner.ContextMenu = Nothing
+            _inner.ContextMenuStrip = ContextMenuStrip
         End Sub
 
         Protected Overrides Sub Dispose(disposing As Boolean)
