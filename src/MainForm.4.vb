@@ -693,6 +693,8 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub ApplyAnalysisProgress(info As AnalysisProgressInfo)
+        ' A page still being read when a run was cancelled reports after the run has ended.
+        If Not _isAnalyzing Then Return
         SetStatusProgress(info.Percent)
         If Not String.IsNullOrEmpty(info.Message) Then SetFooterStatus(info.Message)
     End Sub
