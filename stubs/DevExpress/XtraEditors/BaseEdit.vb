@@ -34,6 +34,8 @@ Namespace DevExpress.XtraEditors
                 If Object.Equals(_editValue, value) Then Return
                 _editValue = value
                 _showing = True
+                ' Mono's multiline TextBox throws when its text is replaced while all of it is selected and scrolled.
+                If TypeOf _inner Is TextBoxBase Then DirectCast(_inner, TextBoxBase).SelectionLength = 0
                 Try
                     ShowEditValue()
                 Finally
