@@ -694,7 +694,7 @@ Partial Public Class MainForm
 
     Private Sub ApplyAnalysisProgress(info As AnalysisProgressInfo)
         ' A page still being read when a run was cancelled reports after the run has ended.
-        If Not _isAnalyzing Then Return
+        If Not (_isAnalyzing OrElse _isExtractingUrls) Then Return
         SetStatusProgress(info.Percent)
         If Not String.IsNullOrEmpty(info.Message) Then SetFooterStatus(info.Message)
     End Sub

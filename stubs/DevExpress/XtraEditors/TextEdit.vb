@@ -119,7 +119,8 @@ Namespace DevExpress.XtraEditors
         End Property
 
         Public Sub SelectAll()
-            Box.SelectAll()
+            ' Mono's TextBox.SelectAll selects nothing once the user has typed into the box.
+            Box.Select(0, Box.TextLength)
         End Sub
     End Class
 
