@@ -1,5 +1,3 @@
-Imports DevExpress.XtraGrid
-
 ''' <summary>Job 7: the comparison table after a pasted-list run over the test site (a 404 page failing).</summary>
 Public Class ComparisonTableJobsTests
     <Fact>
@@ -7,7 +5,7 @@ Public Class ComparisonTableJobsTests
         UiThread.RunTask(Async Function()
                              Using site = TestSite.Start(), app = Await AppWindow.OpenAsync()
                                  Await app.AnalyzePastedAsync(site.Url("/a"), site.Url("/gone"))
-                                 Dim grid = app.Get(Of GridControl)("gridComparison").Controls.OfType(Of DataGridView)().Single()
+                                 Dim grid = app.Inner(Of DataGridView)("gridComparison")
                                  Assert.Equal(2, grid.Rows.Count)
 
                                  ' The colours the cells are painted with.
@@ -21,15 +19,13 @@ Public Class ComparisonTableJobsTests
 
                                  ' The context menu acts on the row right-clicked: the failed row's detail, and no headings to copy.
                                  AppWindow.MouseClick(grid, MouseButtons.Right, CellCentre(grid, 1))
-                                 Dim detail = AppWindow.AnswerNextWindow(AddressOf CloseWithTitle)
-                                 app.Click("bbiCtxCompShowDetail")
-                                 Assert.StartsWith("サイト解析詳細 - 2位", Await detail)
+                                 Assert.StartsWith("サイト解析詳細 - 2位", Await app.ClickAndAnswerAsync("bbiCtxCompShowDetail", AddressOf CloseWithTitle))
                                  Assert.False(app.Get(Of DevExpress.XtraBars.BarItem)("bbiCtxCompCopySiteHeadingsMd").Enabled)
 
                                  ' A double-click on a row (under the mouse) opens its detail.
                                  Dim at = CellCentre(grid, 0)
                                  Cursor.Position = grid.PointToScreen(at)
-                                 detail = AppWindow.AnswerNextWindow(AddressOf CloseWithTitle)
+                                 Dim detail = AppWindow.AnswerNextWindow(AddressOf CloseWithTitle)
                                  AppWindow.MouseClick(grid, MouseButtons.Left, at, 2)
                                  Assert.StartsWith("サイト解析詳細 - 1位", Await detail)
 
@@ -42,7 +38,7 @@ Public Class ComparisonTableJobsTests
                                  Assert.StartsWith("## 1位：コーヒーの淹れ方入門", Clipboard.GetText())
                                  Assert.Contains("  - [H2] お湯の温度と蒸らし", Clipboard.GetText())
 
-                                 Assert.Equal(site.Url("/a"), OpenWithFakeOpener(Sub() app.Click("bbiCtxCompOpenUrl")))
+                                 Assert.Equal({site.Url("/a")}, AppWindow.UrlsOpenedBy(Sub() app.Click("bbiCtxCompOpenUrl")))
                              End Using
                          End Function)
     End Sub
@@ -52,13 +48,11 @@ Public Class ComparisonTableJobsTests
         UiThread.RunTask(Async Function()
                              Using site = TestSite.Start(), app = Await AppWindow.OpenAsync()
                                  Await app.AnalyzePastedAsync(site.Url("/a"), site.Url("/b"), site.Url("/gone"))
-                                 Dim grid = app.Get(Of GridControl)("gridComparison").Controls.OfType(Of DataGridView)().Single()
-                                 Dim words = app.Get(Of GridControl)("gridWordFreq").Controls.OfType(Of DataGridView)().Single()
+                                 Dim grid = app.Inner(Of DataGridView)("gridComparison")
                                  Dim outline = app.Get(Of DevExpress.XtraEditors.MemoEdit)("txtOutlineDraft")
                                  Dim badge = app.Get(Of DevExpress.XtraBars.BarStaticItem)("bsiSummaryBadge")
-                                 Dim shownWords = Function() words.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells("Word").Value)).ToList()
                                  Assert.Equal("解析結果：成功 2 / 3件", badge.Caption)
-                                 Assert.Contains("ハンドドリップ", shownWords())
+                                 Assert.Contains("ハンドドリップ", app.RankedWords())
                                  Assert.Contains("ハンドドリップ", outline.Text)
 
                                  ' Excluding /a (only it speaks of ハンドドリップ) recomputes every tab.
@@ -66,13 +60,13 @@ Public Class ComparisonTableJobsTests
                                  app.Click("bbiCtxCompExcludeSite")
                                  Assert.Equal(2, grid.Rows.Count)
                                  Assert.Equal("解析結果：成功 1 / 2件", badge.Caption)
-                                 Assert.DoesNotContain("ハンドドリップ", shownWords())
+                                 Assert.DoesNotContain("ハンドドリップ", app.RankedWords())
                                  Assert.DoesNotContain("ハンドドリップ", outline.Text)
 
                                  app.Click("bbiTabRestoreExcludedSites")
                                  Assert.Equal(3, grid.Rows.Count)
                                  Assert.Equal("解析結果：成功 2 / 3件", badge.Caption)
-                                 Assert.Contains("ハンドドリップ", shownWords())
+                                 Assert.Contains("ハンドドリップ", app.RankedWords())
 
                                  app.Click("bbiCopyComparisonTsv")
                                  Dim tsv = Clipboard.GetText().Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
@@ -80,7 +74,7 @@ Public Class ComparisonTableJobsTests
                                  Assert.StartsWith("順位" & vbTab & "状態" & vbTab & "タイトル", tsv(0))
                                  Assert.StartsWith("1" & vbTab & "成功" & vbTab & "コーヒーの淹れ方入門", tsv(1))
 
-                                 Dim csv = Await SaveThroughDialogAsync(app, "bbiExportComparisonCsv", Path.Combine(app.AppData, "比較.csv"))
+                                 Dim csv = File.ReadAllBytes(Await app.SaveThroughDialogAsync("bbiExportComparisonCsv", "比較.csv"))
                                  Assert.Equal(New Byte() {&HEF, &HBB, &HBF}, csv.Take(3).ToArray())
                                  Dim lines = Text.Encoding.UTF8.GetString(csv, 3, csv.Length - 3).Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
                                  Assert.Equal(tsv.Select(Function(l) l.Split(vbTab(0))(0)), lines.Select(Function(l) l.Split(","c)(0)))
@@ -96,38 +90,5 @@ Public Class ComparisonTableJobsTests
     Private Shared Function CloseWithTitle(f As Form) As String
         f.Close()
         Return f.Text
-    End Function
-
-    ''' <summary>Clicks a save item, saves to the path in the save dialog, closes the 保存完了 box; gives the file.</summary>
-    Friend Shared Async Function SaveThroughDialogAsync(app As AppWindow, item As String, target As String) As Task(Of Byte())
-        Dim done As Task(Of String) = Nothing
-        Dim saved = AppWindow.AnswerNextWindow(Function(f)
-                                                   done = AppWindow.AnswerNextWindow(AddressOf AppWindow.CloseMessageBox)
-                                                   Return AppWindow.SaveAs(f, target)
-                                               End Function)
-        app.Click(item)
-        Await saved
-        Assert.StartsWith("保存完了", Await done)
-        Return File.ReadAllBytes(target)
-    End Function
-
-    ''' <summary>Runs the action with a fake xdg-open first on PATH and gives the URL it was handed.</summary>
-    Friend Shared Function OpenWithFakeOpener(action As Action) As String
-        Dim dir = AppWindow.NewTempFolder()
-        Dim log = Path.Combine(dir, "opened")
-        File.WriteAllText(Path.Combine(dir, "xdg-open"), $"#!/bin/sh{vbLf}printf '%s' ""$1"" > '{log}.part' && mv '{log}.part' '{log}'{vbLf}")
-        Process.Start("chmod", $"+x '{dir}/xdg-open'").WaitForExit()
-        Dim oldPath = Environment.GetEnvironmentVariable("PATH")
-        Environment.SetEnvironmentVariable("PATH", dir & ":" & oldPath)
-        Try
-            action()
-        Finally
-            Environment.SetEnvironmentVariable("PATH", oldPath)
-        End Try
-        Dim limit = DateTime.UtcNow.AddSeconds(10)
-        While Not File.Exists(log) AndAlso DateTime.UtcNow < limit
-            Thread.Sleep(50)
-        End While
-        Return If(File.Exists(log), File.ReadAllText(log), Nothing)
     End Function
 End Class

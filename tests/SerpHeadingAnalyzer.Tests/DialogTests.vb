@@ -1,13 +1,7 @@
-Imports System.Reflection
 Imports DevExpress.XtraEditors
 
 ''' <summary>The settings, site detail and about dialogs, opened and used as the main window uses them.</summary>
 Public Class DialogTests
-    ''' <summary>A control of a dialog by its designer name (the designer fields are Friend).</summary>
-    Private Shared Function Ctl(Of T)(form As Form, name As String) As T
-        Return CType(form.GetType().GetProperty(name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(form), T)
-    End Function
-
     ''' <summary>Shows the dialog modally, runs the user's steps once it is on screen and returns how it closed.</summary>
     Private Shared Function ShowAndUse(dlg As Form, steps As Action) As DialogResult
         Dim failure As Exception = Nothing
@@ -41,32 +35,32 @@ Public Class DialogTests
                              Using dlg As New SettingsDialog(target)
                                  Dim result = ShowAndUse(dlg, Sub()
                                      ' Saved values are shown, clamped into the editors' ranges.
-                                     Assert.Equal(0, Ctl(Of ComboBoxEdit)(dlg, "cboTopCount").SelectedIndex)
-                                     Assert.Equal(60D, Ctl(Of SpinEdit)(dlg, "spnTimeoutSec").Value)
-                                     Assert.Equal(1D, Ctl(Of SpinEdit)(dlg, "spnMaxConcurrency").Value)
-                                     Assert.Equal(250D, Ctl(Of SpinEdit)(dlg, "spnRequestIntervalMs").Value)
-                                     Assert.True(Ctl(Of CheckEdit)(dlg, "chkExcludeSearchQuery").Checked)
-                                     Assert.Equal("a.example" & vbCrLf & "b.example", Ctl(Of MemoEdit)(dlg, "txtExcludedDomains").Text)
-                                     Assert.Equal("おすすめ", Ctl(Of MemoEdit)(dlg, "txtExcludedWords").Text)
+                                     Assert.Equal(0, AppWindow.Member(Of ComboBoxEdit)(dlg, "cboTopCount").SelectedIndex)
+                                     Assert.Equal(60D, AppWindow.Member(Of SpinEdit)(dlg, "spnTimeoutSec").Value)
+                                     Assert.Equal(1D, AppWindow.Member(Of SpinEdit)(dlg, "spnMaxConcurrency").Value)
+                                     Assert.Equal(250D, AppWindow.Member(Of SpinEdit)(dlg, "spnRequestIntervalMs").Value)
+                                     Assert.True(AppWindow.Member(Of CheckEdit)(dlg, "chkExcludeSearchQuery").Checked)
+                                     Assert.Equal("a.example" & vbCrLf & "b.example", AppWindow.Member(Of MemoEdit)(dlg, "txtExcludedDomains").Text)
+                                     Assert.Equal("おすすめ", AppWindow.Member(Of MemoEdit)(dlg, "txtExcludedWords").Text)
 
-                                     Ctl(Of SimpleButton)(dlg, "btnResetDefaults").PerformClick()
-                                     Assert.Equal(1, Ctl(Of ComboBoxEdit)(dlg, "cboTopCount").SelectedIndex)
-                                     Assert.Equal(15D, Ctl(Of SpinEdit)(dlg, "spnTimeoutSec").Value)
-                                     Assert.Equal(4D, Ctl(Of SpinEdit)(dlg, "spnMaxConcurrency").Value)
-                                     Assert.Equal(0D, Ctl(Of SpinEdit)(dlg, "spnRequestIntervalMs").Value)
-                                     Assert.False(Ctl(Of CheckEdit)(dlg, "chkExcludeSearchQuery").Checked)
-                                     Assert.Equal("", Ctl(Of MemoEdit)(dlg, "txtExcludedDomains").Text)
+                                     AppWindow.Member(Of SimpleButton)(dlg, "btnResetDefaults").PerformClick()
+                                     Assert.Equal(1, AppWindow.Member(Of ComboBoxEdit)(dlg, "cboTopCount").SelectedIndex)
+                                     Assert.Equal(15D, AppWindow.Member(Of SpinEdit)(dlg, "spnTimeoutSec").Value)
+                                     Assert.Equal(4D, AppWindow.Member(Of SpinEdit)(dlg, "spnMaxConcurrency").Value)
+                                     Assert.Equal(0D, AppWindow.Member(Of SpinEdit)(dlg, "spnRequestIntervalMs").Value)
+                                     Assert.False(AppWindow.Member(Of CheckEdit)(dlg, "chkExcludeSearchQuery").Checked)
+                                     Assert.Equal("", AppWindow.Member(Of MemoEdit)(dlg, "txtExcludedDomains").Text)
 
                                      ' Edits as a user makes them; out-of-range numbers are held to the ranges.
-                                     Ctl(Of ComboBoxEdit)(dlg, "cboTopCount").SelectedIndex = 0
-                                     Ctl(Of SpinEdit)(dlg, "spnTimeoutSec").EditValue = 3
-                                     Ctl(Of SpinEdit)(dlg, "spnMaxConcurrency").EditValue = 12
-                                     Ctl(Of SpinEdit)(dlg, "spnRequestIntervalMs").EditValue = 9000
-                                     Ctl(Of CheckEdit)(dlg, "chkExcludeSearchQuery").Checked = True
-                                     Ctl(Of MemoEdit)(dlg, "txtExcludedDomains").Text =
+                                     AppWindow.Member(Of ComboBoxEdit)(dlg, "cboTopCount").SelectedIndex = 0
+                                     AppWindow.Member(Of SpinEdit)(dlg, "spnTimeoutSec").EditValue = 3
+                                     AppWindow.Member(Of SpinEdit)(dlg, "spnMaxConcurrency").EditValue = 12
+                                     AppWindow.Member(Of SpinEdit)(dlg, "spnRequestIntervalMs").EditValue = 9000
+                                     AppWindow.Member(Of CheckEdit)(dlg, "chkExcludeSearchQuery").Checked = True
+                                     AppWindow.Member(Of MemoEdit)(dlg, "txtExcludedDomains").Text =
                                          "https://www.Example.com/path" & vbCrLf & "# comment" & vbCrLf & "example.com, .Foo.org.、shop.example/x"
-                                     Ctl(Of MemoEdit)(dlg, "txtExcludedWords").Text = "SEO、seo" & vbLf & "#memo" & vbLf & "  対策  ,"
-                                     Ctl(Of SimpleButton)(dlg, "btnOk").PerformClick()
+                                     AppWindow.Member(Of MemoEdit)(dlg, "txtExcludedWords").Text = "SEO、seo" & vbLf & "#memo" & vbLf & "  対策  ,"
+                                     AppWindow.Member(Of SimpleButton)(dlg, "btnOk").PerformClick()
                                  End Sub)
                                  Assert.Equal(DialogResult.OK, result)
                                  dlg.ApplyTo(target)
@@ -102,16 +96,16 @@ Public Class DialogTests
         UiThread.Run(Sub()
                          Using dlg As New SiteHeadingDetailDialog(page)
                              ShowAndUse(dlg, Sub()
-                                 Assert.Contains("2位", Ctl(Of LabelControl)(dlg, "lblHeaderMeta").Text)
-                                 Assert.Contains("example.com", Ctl(Of LabelControl)(dlg, "lblHeaderMeta").Text)
-                                 Assert.Equal("見出しの付け方", Ctl(Of LabelControl)(dlg, "lblHeaderTitle").Text)
-                                 Assert.Equal(page.Url, Ctl(Of TextEdit)(dlg, "txtUrl").Text)
-                                 Assert.Equal("説明文です。", Ctl(Of MemoEdit)(dlg, "txtMetaDescription").Text)
-                                 Assert.Contains("12,345文字", Ctl(Of LabelControl)(dlg, "lblMetricsSummary").Text)
-                                 Assert.Contains("合計 5件", Ctl(Of LabelControl)(dlg, "lblHeadingsHeader").Text)
+                                 Assert.Contains("2位", AppWindow.Member(Of LabelControl)(dlg, "lblHeaderMeta").Text)
+                                 Assert.Contains("example.com", AppWindow.Member(Of LabelControl)(dlg, "lblHeaderMeta").Text)
+                                 Assert.Equal("見出しの付け方", AppWindow.Member(Of LabelControl)(dlg, "lblHeaderTitle").Text)
+                                 Assert.Equal(page.Url, AppWindow.Member(Of TextEdit)(dlg, "txtUrl").Text)
+                                 Assert.Equal("説明文です。", AppWindow.Member(Of MemoEdit)(dlg, "txtMetaDescription").Text)
+                                 Assert.Contains("12,345文字", AppWindow.Member(Of LabelControl)(dlg, "lblMetricsSummary").Text)
+                                 Assert.Contains("合計 5件", AppWindow.Member(Of LabelControl)(dlg, "lblHeadingsHeader").Text)
 
                                  ' H1 > H2 > H3: one root, two H2s under it, two H3s under the first H2.
-                                 Dim tree = Ctl(Of DevExpress.XtraTreeList.TreeList)(dlg, "treeSiteHeadings")
+                                 Dim tree = AppWindow.Member(Of DevExpress.XtraTreeList.TreeList)(dlg, "treeSiteHeadings")
                                  Assert.Equal(1, tree.Nodes.Count)
                                  Dim h1 = tree.Nodes(0)
                                  Assert.Equal("はじめに", h1.GetValue("HeadingText"))
@@ -120,21 +114,21 @@ Public Class DialogTests
                                  Assert.Equal({"手順A", "手順B"}, {CStr(h1.Nodes(0).Nodes(0).GetValue("HeadingText")), CStr(h1.Nodes(0).Nodes(1).GetValue("HeadingText"))})
                                  Assert.Equal("まとめ", h1.Nodes(1).GetValue("HeadingText"))
 
-                                 Dim copy = Ctl(Of SimpleButton)(dlg, "btnCopyMarkdown")
+                                 Dim copy = AppWindow.Member(Of SimpleButton)(dlg, "btnCopyMarkdown")
                                  Assert.True(copy.Enabled)
                                  copy.PerformClick()
                                  Assert.Equal(String.Join(Environment.NewLine, "## 2位：見出しの付け方（12,345文字）", "- URL: https://www.example.com/a",
                                               "- [H1] はじめに", "  - [H2] 基本", "    - [H3] 手順A", "    - [H3] 手順B", "  - [H2] まとめ", "", ""), Clipboard.GetText())
-                                 Assert.Equal("見出し構成をMarkdown形式でコピーしました。", Ctl(Of LabelControl)(dlg, "lblCopyFeedback").Text)
-                                 Assert.Equal(page.Url, ComparisonTableJobsTests.OpenWithFakeOpener(Sub() Ctl(Of SimpleButton)(dlg, "btnOpenBrowser").PerformClick()))
-                                 Ctl(Of SimpleButton)(dlg, "btnCopyUrl").PerformClick()
+                                 Assert.Equal("見出し構成をMarkdown形式でコピーしました。", AppWindow.Member(Of LabelControl)(dlg, "lblCopyFeedback").Text)
+                                 Assert.Equal({page.Url}, AppWindow.UrlsOpenedBy(Sub() AppWindow.Member(Of SimpleButton)(dlg, "btnOpenBrowser").PerformClick()))
+                                 AppWindow.Member(Of SimpleButton)(dlg, "btnCopyUrl").PerformClick()
                                  Assert.Equal(page.Url, Clipboard.GetText())
                              End Sub)
                          End Using
                          For Each other In {failed, New SerpPageResult With {.IsSuccess = True, .Url = "https://e.example/"}}
                              Using dlg As New SiteHeadingDetailDialog(other)
-                                 ShowAndUse(dlg, Sub() Assert.False(Ctl(Of SimpleButton)(dlg, "btnCopyMarkdown").Enabled))
-                                 If Not other.IsSuccess Then Assert.Equal("タイムアウト", Ctl(Of MemoEdit)(dlg, "txtMetaDescription").Text)
+                                 ShowAndUse(dlg, Sub() Assert.False(AppWindow.Member(Of SimpleButton)(dlg, "btnCopyMarkdown").Enabled))
+                                 If Not other.IsSuccess Then Assert.Equal("タイムアウト", AppWindow.Member(Of MemoEdit)(dlg, "txtMetaDescription").Text)
                              End Using
                          Next
                      End Sub)
@@ -145,7 +139,7 @@ Public Class DialogTests
         Dim v = GetType(AboutForm).Assembly.GetName().Version
         UiThread.Run(Sub()
                          Using dlg As New AboutForm()
-                             ShowAndUse(dlg, Sub() Assert.Equal($"バージョン {v.Major}.{v.Minor}.{v.Build}", Ctl(Of LabelControl)(dlg, "lblVersion").Text))
+                             ShowAndUse(dlg, Sub() Assert.Equal($"バージョン {v.Major}.{v.Minor}.{v.Build}", AppWindow.Member(Of LabelControl)(dlg, "lblVersion").Text))
                          End Using
                      End Sub)
     End Sub

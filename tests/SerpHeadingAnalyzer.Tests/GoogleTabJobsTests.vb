@@ -126,9 +126,7 @@ Public Class GoogleTabJobsTests
                                  app.Get(Of TextEdit)("txtKeyword").Text = "コーヒー 淹れ方"
                                  Await NavigateAsync(app, AddressOf app.Get(Of SimpleButton)("btnGoogleSearch").PerformClick)
 
-                                 Dim shown = AppWindow.AnswerNextWindow(AddressOf AppWindow.CloseMessageBox)
-                                 app.Click("bbiPreviewExtractedUrls")
-                                 Dim message = Await shown
+                                 Dim message = Await app.ClickAndAnswerAsync("bbiPreviewExtractedUrls", AddressOf AppWindow.CloseMessageBox)
                                  Dim root = $"http://127.0.0.1:{site.HttpPort}/"
                                  Assert.StartsWith("抽出URL確認（自然検索のみ）" & vbLf & "広告を除外して 6 件の自然検索URLを検出しました：", message)
                                  Assert.Contains($"1. ハンドドリップコーヒーの淹れ方｜初心者向け基本ガイド{Environment.NewLine}   {root}hand-drip-basics.html", message)
@@ -140,17 +138,13 @@ Public Class GoogleTabJobsTests
                                  Assert.DoesNotContain("除外ドメイン", message)
 
                                  ' The sites' host goes in the settings' excluded domains, as a user types it there.
-                                 Dim settingsDone = AppWindow.AnswerNextWindow(
+                                 Await app.ClickAndAnswerAsync("bbiSettings",
                                      Function(f)
-                                         CType(f.GetType().GetProperty("txtExcludedDomains", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(f), MemoEdit).Text = "127.0.0.1"
-                                         CType(f.GetType().GetProperty("btnOk", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(f), SimpleButton).PerformClick()
+                                         AppWindow.Member(Of MemoEdit)(f, "txtExcludedDomains").Text = "127.0.0.1"
+                                         AppWindow.Member(Of SimpleButton)(f, "btnOk").PerformClick()
                                          Return ""
                                      End Function)
-                                 app.Click("bbiSettings")
-                                 Await settingsDone
-                                 shown = AppWindow.AnswerNextWindow(AddressOf AppWindow.CloseMessageBox)
-                                 app.Click("bbiBarPreviewUrls")
-                                 message = Await shown
+                                 message = Await app.ClickAndAnswerAsync("bbiBarPreviewUrls", AddressOf AppWindow.CloseMessageBox)
                                  Assert.Contains("広告を除外して 0 件の自然検索URLを検出しました：" & Environment.NewLine & "（※詳細設定の除外ドメインにより 6 件を除外しています）", message)
                                  Assert.DoesNotContain(root, message)
                              End Using
@@ -170,21 +164,19 @@ Public Class GoogleTabJobsTests
                                  app.Click("bbiAnalyzeSerp")
                                  Await AppWindow.WaitUntilAsync(Function() app.Footer.StartsWith("解析完了"))
                                  Assert.StartsWith("解析完了：成功 6件 / 失敗 0件", app.Footer)
-                                 Dim rows = app.Get(Of DevExpress.XtraGrid.GridControl)("gridComparison").Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().
+                                 Dim rows = app.Inner(Of DataGridView)("gridComparison").Rows.Cast(Of DataGridViewRow)().
                                      Select(Function(r) CType(r.Tag, SerpPageResult).Url).ToList()
                                  Assert.Equal({"hand-drip-basics", "iced-coffee", "water-temperature", "french-press", "grind-size", "bean-storage"}.
                                                   Select(Function(n) $"http://127.0.0.1:{site.HttpPort}/{n}.html"), rows)
                                  Assert.Equal(6, app.Get(Of DevExpress.XtraTreeList.TreeList)("treeHeadings").Nodes.Count)
-                                 Assert.Contains("コーヒー豆", app.Get(Of DevExpress.XtraGrid.GridControl)("gridWordFreq").Controls.OfType(Of DataGridView)().Single().
-                                                     Rows.Cast(Of DataGridViewRow)().Select(Function(r) CType(r.Tag, WordFrequencyItem).Word))
+                                 Assert.Contains("コーヒー豆", app.Inner(Of DataGridView)("gridWordFreq").Rows.Cast(Of DataGridViewRow)().Select(Function(r) CType(r.Tag, WordFrequencyItem).Word))
                                  Assert.StartsWith("# 記事構成案たたき台：コーヒー 淹れ方", app.Get(Of MemoEdit)("txtOutlineDraft").Text)
 
                                  ' The search page fails to load while the stand-in is down: chromium's error page is no results page.
                                  site.Kill()
                                  Await NavigateAsync(app, AddressOf app.Get(Of SimpleButton)("btnGoogleSearch").PerformClick)
-                                 Dim shown = AppWindow.AnswerNextWindow(AddressOf AppWindow.CloseMessageBox)
-                                 app.Click("bbiRunActiveAnalysis")
-                                 Assert.StartsWith("検索結果ページではありません" & vbLf & "内蔵ブラウザに表示中のページは、Googleの検索結果ページではありません。", Await shown)
+                                 Assert.StartsWith("検索結果ページではありません" & vbLf & "内蔵ブラウザに表示中のページは、Googleの検索結果ページではありません。",
+                                                   Await app.ClickAndAnswerAsync("bbiRunActiveAnalysis", AddressOf AppWindow.CloseMessageBox))
                              End Using
                          End Function)
     End Sub

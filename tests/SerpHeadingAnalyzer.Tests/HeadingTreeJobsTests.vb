@@ -1,4 +1,3 @@
-Imports DevExpress.XtraTreeList
 Imports DevExpress.XtraTreeList.Nodes
 
 ''' <summary>Job 8: the heading tree after a pasted-list run over the test site (a 404 page failing).</summary>
@@ -8,7 +7,7 @@ Public Class HeadingTreeJobsTests
         UiThread.RunTask(Async Function()
                              Using site = TestSite.Start(), app = Await AppWindow.OpenAsync()
                                  Await app.AnalyzePastedAsync(site.Url("/a"), site.Url("/gone"))
-                                 Dim tree = app.Get(Of TreeList)("treeHeadings").Controls.OfType(Of TreeView)().Single()
+                                 Dim tree = app.Inner(Of TreeView)("treeHeadings")
                                  ' Pages and their H1s open: 2 pages, the H1 and its 3 H2s; 3 H3s hidden.
                                  Assert.Equal(6, Shown(tree).Count)
 
@@ -30,7 +29,7 @@ Public Class HeadingTreeJobsTests
                                  Assert.Equal($"- [H2] お湯の温度と蒸らし{vbLf}  - [H3] お湯の温度と蒸らしのポイント2{vbLf}", Clipboard.GetText().Replace(vbCr, ""))
                                  app.Click("bbiCtxTreeCopyUrl")
                                  Assert.Equal(site.Url("/a"), Clipboard.GetText())
-                                 Assert.Equal(site.Url("/a"), ComparisonTableJobsTests.OpenWithFakeOpener(Sub() app.Click("bbiCtxTreeOpenUrl")))
+                                 Assert.Equal({site.Url("/a")}, AppWindow.UrlsOpenedBy(Sub() app.Click("bbiCtxTreeOpenUrl")))
 
                                  ' A page's node gives a section with its URL, its headings nested below.
                                  RightClick(tree, "コーヒーの淹れ方入門（")
@@ -45,7 +44,7 @@ Public Class HeadingTreeJobsTests
                                  Assert.Contains("## 2位：", all)
                                  Assert.Contains("- 状態: ", all)
 
-                                 Dim csv = Await ComparisonTableJobsTests.SaveThroughDialogAsync(app, "bbiExportHeadingsCsv", Path.Combine(app.AppData, "見出し.csv"))
+                                 Dim csv = File.ReadAllBytes(Await app.SaveThroughDialogAsync("bbiExportHeadingsCsv", "見出し.csv"))
                                  Assert.Equal(New Byte() {&HEF, &HBB, &HBF}, csv.Take(3).ToArray())
                                  Dim lines = Text.Encoding.UTF8.GetString(csv, 3, csv.Length - 3).Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries)
                                  Assert.Equal("順位,サイトタイトル,タグ,見出しテキスト,見出し文字数,ドメイン,URL", lines(0))

@@ -1,7 +1,5 @@
-Imports System.Reflection
 Imports DevExpress.XtraBars
 Imports DevExpress.XtraEditors
-Imports DevExpress.XtraGrid
 
 ''' <summary>Jobs 5 and 6: editing the pasted URL list, and analysing it (progress, failures, excluded domains, cancel).</summary>
 Public Class ManualUrlJobsTests
@@ -21,11 +19,11 @@ Public Class ManualUrlJobsTests
                                  ' Right-click opens the list's own menu; copy the selected part, then select all and copy.
                                  Dim menu = box.ContextMenuStrip
                                  box.Select(0, 19)
-                                 RightClick(box)
+                                 AppWindow.MouseClick(box, MouseButtons.Right, New Point(5, 5))
                                  Assert.True(menu.Visible)
                                  app.Click("bbiCtxManualCopySel")
                                  Assert.Equal("https://a.example/1", Clipboard.GetText())
-                                 RightClick(box)
+                                 AppWindow.MouseClick(box, MouseButtons.Right, New Point(5, 5))
                                  app.Click("bbiCtxManualSelectAll")
                                  app.Click("bbiCtxManualCopySel")
                                  Assert.Equal(memo.Text, Clipboard.GetText())
@@ -54,9 +52,7 @@ Public Class ManualUrlJobsTests
                                  Assert.False(app.Get(Of BarItem)("bbiRunActiveAnalysis").Enabled)
                                  Assert.False(app.Get(Of BarItem)("bbiAnalyzeManualUrls").Enabled)
                                  app.Get(Of MemoEdit)("txtManualUrls").Text = $"http://localhost:{site.Port}/c"
-                                 Dim none = AppWindow.AnswerNextWindow(AddressOf AppWindow.CloseMessageBox)
-                                 app.Click("bbiRunActiveAnalysis")
-                                 Assert.StartsWith("解析対象が0件です" & vbLf & "入力されたすべてのURLが", Await none)
+                                 Assert.StartsWith("解析対象が0件です" & vbLf & "入力されたすべてのURLが", Await app.ClickAndAnswerAsync("bbiRunActiveAnalysis", AddressOf AppWindow.CloseMessageBox))
 
                                  app.Get(Of MemoEdit)("txtManualUrls").Text = String.Join(vbCrLf, site.Url("/a"), $"http://localhost:{site.Port}/c", site.Url("/b"), site.Url("/gone"), slow.Url("/s"))
                                  app.Click("bbiRunActiveAnalysis")
@@ -71,7 +67,7 @@ Public Class ManualUrlJobsTests
 
                                  Dim rows = Cells(app, "gridComparison", "状態", "URL")
                                  Assert.Equal({"成功|" & site.Url("/a"), "成功|" & site.Url("/b"), "HTTP 404|" & site.Url("/gone"), "成功|" & slow.Url("/s")}, rows)
-                                 Dim tree = app.Get(Of Control)("treeHeadings").Controls.OfType(Of TreeView)().Single()
+                                 Dim tree = app.Inner(Of TreeView)("treeHeadings")
                                  Assert.Equal({"1位", "2位", "3位", "4位"}, tree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
                                  Assert.Contains(tree.Nodes(0).Nodes.Cast(Of TreeNode), Function(n) n.Text = "H1")
                                  Assert.Equal(0, tree.Nodes(2).Nodes.Count)
@@ -120,16 +116,8 @@ Public Class ManualUrlJobsTests
 
     ''' <summary>The texts of the given columns of a grid as the user sees them, one "a|b" string per row.</summary>
     Private Shared Function Cells(app As AppWindow, gridName As String, ParamArray headers As String()) As String()
-        Dim grid = app.Get(Of GridControl)(gridName).Controls.OfType(Of DataGridView)().Single()
+        Dim grid = app.Inner(Of DataGridView)(gridName)
         Dim columns = headers.Select(Function(h) grid.Columns.Cast(Of DataGridViewColumn).Single(Function(c) c.HeaderText = h).Index).ToList()
         Return grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join("|", columns.Select(Function(i) CStr(r.Cells(i).FormattedValue)))).ToArray()
     End Function
-
-    ''' <summary>A right-click as Windows Forms receives it from the window system (button down, then up).</summary>
-    Private Shared Sub RightClick(target As Control)
-        Dim wndProc = GetType(Control).GetMethod("WndProc", BindingFlags.Instance Or BindingFlags.NonPublic)
-        For Each msg In {&H204, &H205}
-            wndProc.Invoke(target, {Message.Create(target.Handle, msg, New IntPtr(If(msg = &H204, 2, 0)), New IntPtr(5 << 16 Or 5))})
-        Next
-    End Sub
 End Class

@@ -7,10 +7,6 @@ Imports DevExpress.XtraGrid.Views.Grid
 Public Class SettingsAndHelpJobsTests
     Private Const Members As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic
 
-    Private Shared Function Ctl(Of T)(form As Form, name As String) As T
-        Return CType(form.GetType().GetProperty(name, Members).GetValue(form), T)
-    End Function
-
     Private Shared Function Rows(Of T)(app As AppWindow, view As String) As List(Of T)
         Dim v = app.Get(Of GridView)(view)
         Return Enumerable.Range(0, 100).Select(Function(i) v.GetRow(i)).TakeWhile(Function(r) r IsNot Nothing).Cast(Of T)().ToList()
@@ -48,18 +44,16 @@ Public Class SettingsAndHelpJobsTests
                                  Assert.Equal(4, Rows(Of SerpPageResult)(app, "viewComparison").Count)
                                  Assert.Contains("ドリップ", Words(app))
 
-                                 Dim answered = AppWindow.AnswerNextWindow(Function(dlg)
-                                                                               Ctl(Of ComboBoxEdit)(dlg, "cboTopCount").SelectedIndex = 0
-                                                                               Ctl(Of SpinEdit)(dlg, "spnTimeoutSec").EditValue = 20
-                                                                               Ctl(Of SpinEdit)(dlg, "spnMaxConcurrency").EditValue = 1
-                                                                               Ctl(Of SpinEdit)(dlg, "spnRequestIntervalMs").EditValue = 400
-                                                                               Ctl(Of MemoEdit)(dlg, "txtExcludedDomains").Text = "localhost"
-                                                                               Ctl(Of MemoEdit)(dlg, "txtExcludedWords").Text = "ドリップ"
-                                                                               Ctl(Of SimpleButton)(dlg, "btnOk").PerformClick()
-                                                                               Return dlg.Text
-                                                                           End Function)
-                                 app.Click("bbiSettings")
-                                 Assert.Equal("詳細設定", Await answered)
+                                 Assert.Equal("詳細設定", Await app.ClickAndAnswerAsync("bbiSettings", Function(dlg)
+                                                                                                       AppWindow.Member(Of ComboBoxEdit)(dlg, "cboTopCount").SelectedIndex = 0
+                                                                                                       AppWindow.Member(Of SpinEdit)(dlg, "spnTimeoutSec").EditValue = 20
+                                                                                                       AppWindow.Member(Of SpinEdit)(dlg, "spnMaxConcurrency").EditValue = 1
+                                                                                                       AppWindow.Member(Of SpinEdit)(dlg, "spnRequestIntervalMs").EditValue = 400
+                                                                                                       AppWindow.Member(Of MemoEdit)(dlg, "txtExcludedDomains").Text = "localhost"
+                                                                                                       AppWindow.Member(Of MemoEdit)(dlg, "txtExcludedWords").Text = "ドリップ"
+                                                                                                       AppWindow.Member(Of SimpleButton)(dlg, "btnOk").PerformClick()
+                                                                                                       Return dlg.Text
+                                                                                                   End Function))
 
                                  ' Applied at once: the caption, the excluded domain's row and the excluded word are gone.
                                  Assert.Equal("詳細設定を保存しました（上限：上位5件／最大待ち時間：20秒／同時読み込み：1件）。", app.Footer)
@@ -74,15 +68,13 @@ Public Class SettingsAndHelpJobsTests
 
                                  ' キャンセル leaves the file and the screen as they were.
                                  Dim before = File.ReadAllText(app.SettingsFile)
-                                 answered = AppWindow.AnswerNextWindow(Function(dlg)
-                                                                           Ctl(Of ComboBoxEdit)(dlg, "cboTopCount").SelectedIndex = 1
-                                                                           Ctl(Of MemoEdit)(dlg, "txtExcludedDomains").Text = ""
-                                                                           Ctl(Of MemoEdit)(dlg, "txtExcludedWords").Text = ""
-                                                                           Ctl(Of SimpleButton)(dlg, "btnCancel").PerformClick()
-                                                                           Return ""
-                                                                       End Function)
-                                 app.Click("bbiSettings")
-                                 Await answered
+                                 Await app.ClickAndAnswerAsync("bbiSettings", Function(dlg)
+                                                                                  AppWindow.Member(Of ComboBoxEdit)(dlg, "cboTopCount").SelectedIndex = 1
+                                                                                  AppWindow.Member(Of MemoEdit)(dlg, "txtExcludedDomains").Text = ""
+                                                                                  AppWindow.Member(Of MemoEdit)(dlg, "txtExcludedWords").Text = ""
+                                                                                  AppWindow.Member(Of SimpleButton)(dlg, "btnCancel").PerformClick()
+                                                                                  Return ""
+                                                                              End Function)
                                  Assert.Equal(before, File.ReadAllText(app.SettingsFile))
                                  Assert.Equal("表示中の上位5サイトを一括解析", app.Get(Of BarItem)("bbiAnalyzeSerp").Caption)
                                  Assert.Equal(3, Rows(Of SerpPageResult)(app, "viewComparison").Count)
@@ -100,42 +92,33 @@ Public Class SettingsAndHelpJobsTests
 
     <Fact>
     Public Sub HelpAndAboutLinks_HandTheUrlToTheOpener_OrShowTheProgramsMessageWithoutOne()
-        Dim bin = AppWindow.NewTempFolder(), log = Path.Combine(bin, "opened.log"), opener = Path.Combine(bin, "xdg-open")
-        File.WriteAllText(opener, $"#!/bin/sh{vbLf}echo ""$1"" >> '{log}'{vbLf}")
-        Process.Start("chmod", $"+x '{opener}'").WaitForExit(10000)
-        Dim oldPath = Environment.GetEnvironmentVariable("PATH")
-        Environment.SetEnvironmentVariable("PATH", bin & ":" & oldPath)
-        Try
-            UiThread.RunTask(Async Function()
-                                 Using app = Await AppWindow.OpenAsync()
-                                     For Each item In {"bbiOpenManual", "bbiCheckLatestVersion", "bbiOpenOfficialSite", "bbiCreditLink"}
-                                         app.Click(item)
-                                     Next
-                                     Dim about = AppWindow.AnswerNextWindow(Function(f)
-                                                                                ClickLink(Ctl(Of Control)(f, "hlLatestVersion"))
-                                                                                ClickLink(Ctl(Of Control)(f, "hlOfficialSite"))
-                                                                                Ctl(Of SimpleButton)(f, "btnClose").PerformClick()
-                                                                                Return f.Text
-                                                                            End Function)
-                                     app.Click("bbiAbout")
-                                     Await about
-                                     Await AppWindow.WaitUntilAsync(Function() File.Exists(log) AndAlso File.ReadAllLines(log).Length >= 6, 10)
-                                     Dim expected = {"https://tools-vendor.example/help/serp-heading-analyzer.html", "https://tools-vendor.example/freesoft/",
-                                                     "https://tools-vendor.example/", "https://tools-vendor.example/",
-                                                     "https://weldalia-web.example/freesoft/", "https://weldalia-web.example/"}
-                                     Assert.Equal(expected.OrderBy(Function(u) u), File.ReadAllLines(log).OrderBy(Function(u) u))
+        UiThread.RunTask(Async Function()
+                             Using app = Await AppWindow.OpenAsync()
+                                 Dim about As Task(Of String) = Nothing
+                                 Dim opened = AppWindow.UrlsOpenedBy(Sub()
+                                                                         For Each item In {"bbiOpenManual", "bbiCheckLatestVersion", "bbiOpenOfficialSite", "bbiCreditLink"}
+                                                                             app.Click(item)
+                                                                         Next
+                                                                         about = AppWindow.AnswerNextWindow(Function(f)
+                                                                                                                ClickLink(AppWindow.Member(Of Control)(f, "hlLatestVersion"))
+                                                                                                                ClickLink(AppWindow.Member(Of Control)(f, "hlOfficialSite"))
+                                                                                                                AppWindow.Member(Of SimpleButton)(f, "btnClose").PerformClick()
+                                                                                                                Return f.Text
+                                                                                                            End Function)
+                                                                         app.Click("bbiAbout")
+                                                                     End Sub, 6)
+                                 Await about
+                                 Dim expected = {"https://tools-vendor.example/help/serp-heading-analyzer.html", "https://tools-vendor.example/freesoft/",
+                                                 "https://tools-vendor.example/", "https://tools-vendor.example/",
+                                                 "https://weldalia-web.example/freesoft/", "https://weldalia-web.example/"}
+                                 Assert.Equal(expected.OrderBy(Function(u) u), opened.OrderBy(Function(u) u))
 
-                                     ' Without an opener on PATH the program says so in its own message.
-                                     Environment.SetEnvironmentVariable("PATH", AppWindow.NewTempFolder())
-                                     Dim box = AppWindow.AnswerNextWindow(AddressOf AppWindow.CloseMessageBox)
-                                     app.Click("bbiOpenManual")
-                                     Assert.Equal("ブラウザ起動エラー" & vbLf & "既定のWebブラウザを開けませんでした。" & vbCrLf &
-                                                  "URL：https://tools-vendor.example/help/serp-heading-analyzer.html", Await box)
-                                     Environment.SetEnvironmentVariable("PATH", oldPath)
-                                 End Using
-                             End Function)
-        Finally
-            Environment.SetEnvironmentVariable("PATH", oldPath)
-        End Try
+                                 ' Without an opener on PATH the program says so in its own message.
+                                 Dim box = AppWindow.AnswerNextWindow(AddressOf AppWindow.CloseMessageBox)
+                                 AppWindow.UrlsOpenedBy(Sub() app.Click("bbiOpenManual"), 0)
+                                 Assert.Equal("ブラウザ起動エラー" & vbLf & "既定のWebブラウザを開けませんでした。" & vbCrLf &
+                                              "URL：https://tools-vendor.example/help/serp-heading-analyzer.html", Await box)
+                             End Using
+                         End Function)
     End Sub
 End Class

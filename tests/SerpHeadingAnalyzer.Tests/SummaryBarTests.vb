@@ -1,7 +1,6 @@
 Imports System.Text.RegularExpressions
 Imports DevExpress.XtraBars
 Imports DevExpress.XtraEditors
-Imports DevExpress.XtraGrid
 
 ''' <summary>Job 11: the summary bar and the status badge after a run.</summary>
 Public Class SummaryBarTests
@@ -15,7 +14,7 @@ Public Class SummaryBarTests
                                  Assert.Equal("解析結果：0件", badge.Caption)
 
                                  Await app.AnalyzePastedAsync(site.Url("/a"), site.Url("/gone"), site.Url("/b"), site.Url("/c"))
-                                 Dim grid = app.Get(Of GridControl)("gridComparison").Controls.OfType(Of DataGridView)().Single()
+                                 Dim grid = app.Inner(Of DataGridView)("gridComparison")
                                  Dim column = grid.Columns.Cast(Of DataGridViewColumn).Single(Function(c) c.HeaderText = "本文文字数").Index
                                  Dim chars = grid.Rows.Cast(Of DataGridViewRow).Where(Function(r) r.Index <> 1).Select(Function(r) CInt(r.Cells(column).Value)).OrderBy(Function(n) n).ToList()
                                  Assert.Equal($"解析成功: 3 / 4  ｜  平均文字数: {Math.Round(chars.Average()):N0}文字  ｜  中央値: {chars(1):N0}文字  ｜  範囲: {chars(0):N0} 〜 {chars(2):N0}", Shown(bar))

@@ -1,16 +1,12 @@
-Imports System.Reflection
 Imports DevExpress.XtraBars
 Imports DevExpress.XtraEditors
 Imports DevExpress.XtraTab
 
 ''' <summary>Job 10: the view menu switches the result tabs; ファイル > 終了 saves the settings and the next start restores them.</summary>
 Public Class WindowJobsTests
-    Private Const Members As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic
-
     ''' <summary>The editor a bar edit item shows in the tab bar it stands in.</summary>
     Private Shared Function BarEditor(Of T)(app As AppWindow, name As String) As T
-        Dim links = CType(GetType(BarItem).GetField("Links", Members).GetValue(app.Get(Of BarItem)(name)), IEnumerable(Of BarItemLink))
-        Return CType(GetType(BarItemLink).GetField("Editor", Members).GetValue(links.Single()), T)
+        Return app.LinkFields(Of T)(name, "Editor").Single()
     End Function
 
     <Fact>
@@ -33,14 +29,12 @@ Public Class WindowJobsTests
                                  Next
 
                                  ' The top count is saved by the settings dialog; the outline format and the keyword check only on exit.
-                                 Dim answered = AppWindow.AnswerNextWindow(Function(dlg)
-                                                                               Dim combo = CType(dlg.GetType().GetProperty("cboTopCount", Members).GetValue(dlg), ComboBoxEdit)
-                                                                               combo.SelectedIndex = 0
-                                                                               dlg.AcceptButton.PerformClick()
-                                                                               Return ""
-                                                                           End Function)
-                                 app.Click("bbiSettings")
-                                 Await answered
+                                 Await app.ClickAndAnswerAsync("bbiSettings", Function(dlg)
+                                                                                  Dim combo = AppWindow.Member(Of ComboBoxEdit)(dlg, "cboTopCount")
+                                                                                  combo.SelectedIndex = 0
+                                                                                  dlg.AcceptButton.PerformClick()
+                                                                                  Return ""
+                                                                              End Function)
                                  app.Click("bbiShowTabOutline")
                                  BarEditor(Of ComboBoxEdit)(app, "beiOutlineFormat").SelectedIndex = 1
                                  app.Click("bbiShowTabWordFreq")
