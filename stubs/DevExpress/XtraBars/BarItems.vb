@@ -460,12 +460,6 @@ Namespace DevExpress.XtraBars
     End Class
 
     Public Class LinksInfo
-        Inherits Collections.ObjectModel.Collection(Of LinkPersistInfo)
-
-        Public Sub AddRange(links As LinkPersistInfo())
-            For Each link In links
-                Add(link)
-            Next
-        End Sub
+        Inherits NotifyingCollection(Of LinkPersistInfo)
     End Class
 End Namespace

@@ -103,28 +103,16 @@ Namespace DevExpress.XtraBars
     End Class
 
     Public Class BarCollection
-        Inherits Collections.ObjectModel.Collection(Of Bar)
-
-        Public Sub AddRange(bars As Bar())
-            For Each bar In bars
-                Add(bar)
-            Next
-        End Sub
+        Inherits NotifyingCollection(Of Bar)
     End Class
 
     Public Class BarItemCollection
-        Inherits Collections.ObjectModel.Collection(Of BarItem)
+        Inherits NotifyingCollection(Of BarItem)
 
         Private ReadOnly _manager As BarManager
 
         Friend Sub New(manager As BarManager)
             _manager = manager
-        End Sub
-
-        Public Sub AddRange(items As BarItem())
-            For Each barItem In items
-                Add(barItem)
-            Next
         End Sub
 
         Protected Overrides Sub InsertItem(index As Integer, item As BarItem)
@@ -138,12 +126,6 @@ Namespace DevExpress.XtraBars
     End Class
 
     Public Class BarRepositoryItemCollection
-        Inherits Collections.ObjectModel.Collection(Of RepositoryItem)
-
-        Public Sub AddRange(items As RepositoryItem())
-            For Each repositoryItem In items
-                Add(repositoryItem)
-            Next
-        End Sub
+        Inherits NotifyingCollection(Of RepositoryItem)
     End Class
 End Namespace

@@ -53,13 +53,7 @@ Namespace DevExpress.XtraGrid
     End Class
 
     Public Class BaseViewCollection
-        Inherits Collections.ObjectModel.Collection(Of BaseView)
-
-        Public Sub AddRange(views As BaseView())
-            For Each view In views
-                Add(view)
-            Next
-        End Sub
+        Inherits Utils.NotifyingCollection(Of BaseView)
     End Class
 End Namespace
 

@@ -364,12 +364,13 @@ Namespace DevExpress.XtraGrid.Columns
     End Class
 
     Public Class GridColumnCollection
-        Inherits Collections.ObjectModel.Collection(Of GridColumn)
+        Inherits NotifyingCollection(Of GridColumn)
 
         Private ReadOnly _view As GridView
 
         Friend Sub New(view As GridView)
             _view = view
+            Changed = AddressOf view.OnColumnsChanged
         End Sub
 
         ''' <summary>Adds a shown column after the others.</summary>
@@ -378,20 +379,5 @@ Namespace DevExpress.XtraGrid.Columns
             Add(column)
             Return column
         End Function
-
-        Protected Overrides Sub InsertItem(index As Integer, item As GridColumn)
-            MyBase.InsertItem(index, item)
-            _view.OnColumnsChanged()
-        End Sub
-
-        Protected Overrides Sub RemoveItem(index As Integer)
-            MyBase.RemoveItem(index)
-            _view.OnColumnsChanged()
-        End Sub
-
-        Protected Overrides Sub ClearItems()
-            MyBase.ClearItems()
-            _view.OnColumnsChanged()
-        End Sub
     End Class
 End Namespace

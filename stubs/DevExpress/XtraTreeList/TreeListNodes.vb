@@ -123,12 +123,13 @@ Namespace DevExpress.XtraTreeList.Columns
     End Class
 
     Public Class TreeListColumnCollection
-        Inherits Collections.ObjectModel.Collection(Of TreeListColumn)
+        Inherits NotifyingCollection(Of TreeListColumn)
 
         Private ReadOnly _owner As TreeList
 
         Friend Sub New(owner As TreeList)
             _owner = owner
+            Changed = AddressOf owner.OnColumnsChanged
         End Sub
 
         ''' <summary>Adds a new column, hidden until its VisibleIndex is set.</summary>
@@ -137,20 +138,5 @@ Namespace DevExpress.XtraTreeList.Columns
             Add(column)
             Return column
         End Function
-
-        Protected Overrides Sub InsertItem(index As Integer, item As TreeListColumn)
-            MyBase.InsertItem(index, item)
-            _owner.OnColumnsChanged()
-        End Sub
-
-        Protected Overrides Sub RemoveItem(index As Integer)
-            MyBase.RemoveItem(index)
-            _owner.OnColumnsChanged()
-        End Sub
-
-        Protected Overrides Sub ClearItems()
-            MyBase.ClearItems()
-            _owner.OnColumnsChanged()
-        End Sub
     End Class
 End Namespace

@@ -28,42 +28,11 @@ Namespace DevExpress.XtraEditors.Controls
     End Class
 
     Public Class EditorButtonCollection
-        Inherits Collections.ObjectModel.Collection(Of EditorButton)
-
-        Public Sub AddRange(buttons As EditorButton())
-            For Each b In buttons
-                Add(b)
-            Next
-        End Sub
+        Inherits Utils.NotifyingCollection(Of EditorButton)
     End Class
 
-    ''' <summary>The items of a combo box; raises Changed so open editors refill their lists.</summary>
+    ''' <summary>The items of a combo box; Changed makes open editors refill their lists.</summary>
     Public Class ComboBoxItemCollection
-        Inherits Collections.ObjectModel.Collection(Of Object)
-
-        Friend Event Changed As EventHandler
-
-        Public Sub AddRange(values As Object())
-            For Each i In values
-                Items.Add(i)
-            Next
-            RaiseEvent Changed(Me, EventArgs.Empty)
-        End Sub
-
-        Protected Overrides Sub InsertItem(index As Integer, item As Object)
-            MyBase.InsertItem(index, item) : RaiseEvent Changed(Me, EventArgs.Empty)
-        End Sub
-
-        Protected Overrides Sub RemoveItem(index As Integer)
-            MyBase.RemoveItem(index) : RaiseEvent Changed(Me, EventArgs.Empty)
-        End Sub
-
-        Protected Overrides Sub SetItem(index As Integer, item As Object)
-            MyBase.SetItem(index, item) : RaiseEvent Changed(Me, EventArgs.Empty)
-        End Sub
-
-        Protected Overrides Sub ClearItems()
-            MyBase.ClearItems() : RaiseEvent Changed(Me, EventArgs.Empty)
-        End Sub
+        Inherits Utils.NotifyingCollection(Of Object)
     End Class
 End Namespace

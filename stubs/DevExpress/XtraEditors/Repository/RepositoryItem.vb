@@ -165,7 +165,7 @@ Namespace DevExpress.XtraEditors.Repository
         Private _style As TextEditStyles = TextEditStyles.Standard
 
         Public Sub New()
-            AddHandler Items.Changed, Sub(s, e) OnPropertiesChanged()
+            Items.Changed = AddressOf OnPropertiesChanged
         End Sub
 
         Public ReadOnly Property Items As New ComboBoxItemCollection()
