@@ -26,13 +26,15 @@ Namespace DevExpress.Utils
             If container IsNot Nothing Then container.Add(Me)
         End Sub
 
-        ''' <summary>The controller used by controls that were given none.</summary>
-        Friend Shared ReadOnly Property DefaultController As ToolTipController
-            Get
+        ''' <summary>Shows a control's tool tip through the controller, or through the one used by controls that
+        ''' were given none; empty text removes it.</summary>
+        Friend Shared Sub Show(controller As ToolTipController, control As Control, text As String, Optional title As String = Nothing)
+            If controller Is Nothing Then
                 If _default Is Nothing Then _default = New ToolTipController()
-                Return _default
-            End Get
-        End Property
+                controller = _default
+            End If
+            controller.SetToolTip(control, text, title)
+        End Sub
 
         Public ReadOnly Property Appearance As AppearanceObject
         Public ReadOnly Property AppearanceTitle As AppearanceObject
@@ -70,7 +72,7 @@ Namespace DevExpress.Utils
         Public Property ToolTipType As ToolTipType
 
         ''' <summary>Shows text (with an optional bold title) when the pointer rests on the control; empty text removes it.</summary>
-        Friend Sub SetToolTip(control As Control, text As String, Optional title As String = Nothing)
+        Private Sub SetToolTip(control As Control, text As String, title As String)
             If control Is Nothing Then Return
             If String.IsNullOrEmpty(title) Then _titles.Remove(control) Else _titles(control) = title
             _tip.SetToolTip(control, If(text, ""))

@@ -395,9 +395,9 @@ Namespace DevExpress.XtraBars
             ' Mono's ToolStripControlHost leaves a hidden host's control on screen, so it is hidden too.
             link.Editor.Visible = host.Available
             link.Editor.TabStop = _canOpenEdit
-            Dim tips = If(Manager IsNot Nothing AndAlso Manager.ToolTipController IsNot Nothing, Manager.ToolTipController, ToolTipController.DefaultController)
-            tips.SetToolTip(link.Editor, Hint)
-            If link.Editor.Inner IsNot Nothing Then tips.SetToolTip(link.Editor.Inner, Hint)
+            Dim tips = If(Manager Is Nothing, Nothing, Manager.ToolTipController)
+            ToolTipController.Show(tips, link.Editor, Hint)
+            If link.Editor.Inner IsNot Nothing Then ToolTipController.Show(tips, link.Editor.Inner, Hint)
         End Sub
 
         Friend Overrides Function FillsWidth(place As LinkPlace) As Boolean

@@ -76,20 +76,14 @@ Namespace DevExpress.XtraEditors
                 Return _toolTipController
             End Get
             Set(value As ToolTipController)
-                If _toolTipController IsNot value Then EffectiveController.SetToolTip(Me, Nothing)
+                If _toolTipController IsNot value Then ToolTipController.Show(_toolTipController, Me, Nothing)
                 _toolTipController = value
                 UpdateToolTip()
             End Set
         End Property
 
-        Private ReadOnly Property EffectiveController As ToolTipController
-            Get
-                Return If(_toolTipController, ToolTipController.DefaultController)
-            End Get
-        End Property
-
         Private Sub UpdateToolTip()
-            EffectiveController.SetToolTip(Me, _toolTip, _toolTipTitle)
+            ToolTipController.Show(_toolTipController, Me, _toolTip, _toolTipTitle)
         End Sub
 
         Private Sub ApplyAppearance()
@@ -119,7 +113,7 @@ Namespace DevExpress.XtraEditors
         End Function
 
         Protected Overrides Sub Dispose(disposing As Boolean)
-            If disposing Then EffectiveController.SetToolTip(Me, Nothing)
+            If disposing Then ToolTipController.Show(_toolTipController, Me, Nothing)
             MyBase.Dispose(disposing)
         End Sub
     End Class
