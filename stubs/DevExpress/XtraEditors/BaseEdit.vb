@@ -109,6 +109,25 @@ Namespace DevExpress.XtraEditors
             ShowEditValue()
         End Sub
 
+        ''' <summary>Whether a hosted control that does not fill the editor takes its whole height (else it keeps its
+        ''' own height, centred).</summary>
+        Friend Overridable ReadOnly Property IsMultiline As Boolean
+            Get
+                Return False
+            End Get
+        End Property
+
+        Protected Overrides Sub OnLayout(e As LayoutEventArgs)
+            MyBase.OnLayout(e)
+            If _inner Is Nothing OrElse _inner.Dock <> DockStyle.None Then Return
+            ' Set, not docked: Mono's TextBox takes back its last set height when its handle is created.
+            If IsMultiline Then
+                _inner.Bounds = ClientRectangle
+            Else
+                _inner.SetBounds(0, Math.Max(0, (ClientSize.Height - _inner.Height) \ 2), ClientSize.Width, _inner.Height)
+            End If
+        End Sub
+
         Private Function Translate(e As MouseEventArgs) As MouseEventArgs
             Return New MouseEventArgs(e.Button, e.Clicks, e.X + _inner.Left, e.Y + _inner.Top, e.Delta)
         End Function

@@ -109,10 +109,5 @@ Namespace DevExpress.XtraEditors
                 _filling = False
             End Try
         End Sub
-
-        Protected Overrides Sub OnLayout(e As LayoutEventArgs)
-            MyBase.OnLayout(e)
-            If Box IsNot Nothing Then Box.SetBounds(0, Math.Max(0, (ClientSize.Height - Box.Height) \ 2), ClientSize.Width, Box.Height)
-        End Sub
     End Class
 End Namespace

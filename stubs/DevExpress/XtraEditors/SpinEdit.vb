@@ -70,10 +70,5 @@ Namespace DevExpress.XtraEditors
             Box.ReadOnly = p.ReadOnly
             Box.InterceptArrowKeys = Not p.ReadOnly
         End Sub
-
-        Protected Overrides Sub OnLayout(e As LayoutEventArgs)
-            MyBase.OnLayout(e)
-            If Box IsNot Nothing Then Box.SetBounds(0, Math.Max(0, (ClientSize.Height - Box.Height) \ 2), ClientSize.Width, Box.Height)
-        End Sub
     End Class
 End Namespace

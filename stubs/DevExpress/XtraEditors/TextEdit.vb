@@ -36,12 +36,6 @@ Namespace DevExpress.XtraEditors
             End Get
         End Property
 
-        Friend Overridable ReadOnly Property IsMultiline As Boolean
-            Get
-                Return False
-            End Get
-        End Property
-
         Public Overrides Property Text As String
             Get
                 Return If(Box Is Nothing, MyBase.Text, Box.Text)
@@ -90,13 +84,6 @@ Namespace DevExpress.XtraEditors
 
         Protected Overrides Sub OnLayout(e As LayoutEventArgs)
             MyBase.OnLayout(e)
-            If Box Is Nothing Then Return
-            ' Set, not docked: Mono's TextBox takes back its last set height when its handle is created.
-            If IsMultiline Then
-                Box.Bounds = ClientRectangle
-            Else
-                Box.SetBounds(0, Math.Max(0, (ClientSize.Height - Box.Height) \ 2), ClientSize.Width, Box.Height)
-            End If
             UpdatePrompt()
         End Sub
 
