@@ -53,6 +53,16 @@ Namespace DevExpress.XtraEditors
             _properties.RaiseEditValueChanged(Me, e)
         End Sub
 
+        ''' <summary>EditValue converted, or the fallback when it is empty or cannot be converted.</summary>
+        Friend Function EditValueAs(Of T)(convert As Func(Of Object, T), fallback As T) As T
+            If _editValue Is Nothing OrElse TypeOf _editValue Is DBNull Then Return fallback
+            Try
+                Return convert(_editValue)
+            Catch ex As Exception When TypeOf ex Is FormatException OrElse TypeOf ex Is InvalidCastException OrElse TypeOf ex Is OverflowException
+                Return fallback
+            End Try
+        End Function
+
         ''' <summary>True while EditValue is being pushed into the hosted control.</summary>
         Friend ReadOnly Property ShowingValue As Boolean
             Get

@@ -32,27 +32,16 @@ Namespace DevExpress.XtraEditors
 
         Public Property Checked As Boolean
             Get
-                Return ToBoolean(EditValue)
+                Return EditValueAs(AddressOf Convert.ToBoolean, False)
             End Get
             Set(value As Boolean)
                 EditValue = value
             End Set
         End Property
 
-        Private Shared Function ToBoolean(value As Object) As Boolean
-            If value Is Nothing OrElse TypeOf value Is DBNull Then Return False
-            Try
-                Return Convert.ToBoolean(value)
-            Catch ex As FormatException
-                Return False
-            Catch ex As InvalidCastException
-                Return False
-            End Try
-        End Function
-
         Friend Overrides Sub ShowEditValue()
             If Box Is Nothing Then Return
-            Dim value = ToBoolean(EditValue)
+            Dim value = Checked
             If Box.Checked = value Then Return
             Box.Checked = value
             Properties.RaiseCheckedChanged(Me, EventArgs.Empty)

@@ -57,16 +57,8 @@ Namespace DevExpress.XtraEditors
             If Box Is Nothing Then Return
             Dim before = Box.SelectedIndex
             Dim index = IndexOfValue(EditValue)
-            If index >= 0 Then
-                Box.SelectedIndex = index
-            Else
-                If Box.DropDownStyle = ComboBoxStyle.DropDownList Then
-                    Box.SelectedIndex = -1
-                Else
-                    Box.SelectedIndex = -1
-                    Box.Text = If(EditValue Is Nothing, "", Convert.ToString(EditValue))
-                End If
-            End If
+            Box.SelectedIndex = index
+            If index < 0 AndAlso Box.DropDownStyle <> ComboBoxStyle.DropDownList Then Box.Text = If(EditValue Is Nothing, "", Convert.ToString(EditValue))
             If Box.SelectedIndex <> before Then Properties.RaiseSelectedIndexChanged(Me, EventArgs.Empty)
         End Sub
 
@@ -98,13 +90,7 @@ Namespace DevExpress.XtraEditors
                 Next
                 Box.ItemHeight = rowHeight
                 Box.Enabled = Not Properties.ReadOnly
-            Finally
-                _filling = False
-            End Try
-            Dim index = IndexOfValue(EditValue)
-            _filling = True
-            Try
-                Box.SelectedIndex = index
+                Box.SelectedIndex = IndexOfValue(EditValue)
             Finally
                 _filling = False
             End Try

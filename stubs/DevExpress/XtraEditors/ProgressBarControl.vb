@@ -22,13 +22,7 @@ Namespace DevExpress.XtraEditors
         ''' <summary>EditValue clamped into Minimum..Maximum.</summary>
         Friend ReadOnly Property Position As Integer
             Get
-                Dim v As Integer
-                Try
-                    v = If(EditValue Is Nothing OrElse TypeOf EditValue Is DBNull, Properties.Minimum, Convert.ToInt32(EditValue))
-                Catch ex As Exception When TypeOf ex Is FormatException OrElse TypeOf ex Is InvalidCastException OrElse TypeOf ex Is OverflowException
-                    v = Properties.Minimum
-                End Try
-                Return Math.Max(Properties.Minimum, Math.Min(Properties.Maximum, v))
+                Return Math.Max(Properties.Minimum, Math.Min(Properties.Maximum, EditValueAs(AddressOf Convert.ToInt32, Properties.Minimum)))
             End Get
         End Property
 

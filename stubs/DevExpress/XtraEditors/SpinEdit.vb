@@ -43,13 +43,7 @@ Namespace DevExpress.XtraEditors
 
         Friend Overrides Sub ShowEditValue()
             If Box Is Nothing Then Return
-            Dim v As Decimal
-            Try
-                v = If(EditValue Is Nothing OrElse TypeOf EditValue Is DBNull, 0D, Convert.ToDecimal(EditValue))
-            Catch ex As Exception When TypeOf ex Is FormatException OrElse TypeOf ex Is InvalidCastException OrElse TypeOf ex Is OverflowException
-                v = 0D
-            End Try
-            v = Clamp(v)
+            Dim v = Clamp(EditValueAs(AddressOf Convert.ToDecimal, 0D))
             If Box.Value <> v Then Box.Value = v
         End Sub
 
