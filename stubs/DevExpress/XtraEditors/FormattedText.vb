@@ -134,6 +134,8 @@ Namespace DevExpress.XtraEditors
                           End Sub
             For Each r In Parse(text, allowHtml)
                 Dim f = fontFor(r)
+                Dim addPiece = Sub(s As String) line.Add(New Piece With {.Text = s, .Font = f, .Color = r.Color, .Href = r.Href, .Underline = r.Underline OrElse r.Href IsNot Nothing,
+                                                                        .Bounds = New RectangleF(x, 0, measure(s, f), tall(s, f))})
                 For Each m As Match In TokenPattern.Matches(r.Text)
                     Dim tok = m.Value
                     If tok = vbLf OrElse tok = vbCrLf Then
@@ -152,8 +154,7 @@ Namespace DevExpress.XtraEditors
                                 While n < tok.Length AndAlso measure(tok.Substring(0, n + 1), f) <= limit
                                     n += 1
                                 End While
-                                line.Add(New Piece With {.Text = tok.Substring(0, n), .Font = f, .Color = r.Color, .Href = r.Href, .Underline = r.Underline OrElse r.Href IsNot Nothing,
-                                                         .Bounds = New RectangleF(0, 0, measure(tok.Substring(0, n), f), tall(tok.Substring(0, n), f))})
+                                addPiece(tok.Substring(0, n))
                                 newLine()
                                 tok = tok.Substring(n)
                                 w = measure(tok, f)
@@ -169,7 +170,7 @@ Namespace DevExpress.XtraEditors
                             cut = True
                         End If
                     End If
-                    line.Add(New Piece With {.Text = tok, .Font = f, .Color = r.Color, .Href = r.Href, .Underline = r.Underline OrElse r.Href IsNot Nothing, .Bounds = New RectangleF(x, 0, w, tall(tok, f))})
+                    addPiece(tok)
                     x += w
                 Next
             Next

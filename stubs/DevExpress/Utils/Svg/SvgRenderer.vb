@@ -8,7 +8,7 @@ Imports System.Xml
 Namespace DevExpress.Utils.Svg
     Friend NotInheritable Class SvgRenderer
         Private Shared ReadOnly NumberPattern As New Regex("[-+]?(?:\d+\.?\d*|\.\d+)(?:[eE][-+]?\d+)?")
-        Private Shared ReadOnly PathTokenPattern As New Regex("[MmLlHhVvCcSsQqTtAaZz]|[-+]?(?:\d+\.?\d*|\.\d+)(?:[eE][-+]?\d+)?")
+        Private Shared ReadOnly PathTokenPattern As New Regex("[MmLlHhVvCcSsQqTtAaZz]|" & NumberPattern.ToString())
 
         Private Sub New()
         End Sub
