@@ -9,7 +9,7 @@ Namespace DevExpress.Utils
         Private Shared _default As ToolTipController
         Private _boldFallback As Font
 
-        Public Sub New()
+        Private Sub New()
             _tip.ShowAlways = True
             _tip.OwnerDraw = True
             AddHandler _tip.Popup, AddressOf Tip_Popup

@@ -48,7 +48,7 @@ Namespace DevExpress.XtraEditors
         ''' <summary>Raised whenever EditValue changes, by code or by the user.</summary>
         Public Event EditValueChanged As EventHandler
 
-        Protected Overridable Sub OnEditValueChanged(e As EventArgs)
+        Private Sub OnEditValueChanged(e As EventArgs)
             RaiseEvent EditValueChanged(Me, e)
             _properties.RaiseEditValueChanged(Me, e)
         End Sub

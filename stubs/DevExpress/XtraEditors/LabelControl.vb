@@ -105,11 +105,7 @@ Namespace DevExpress.XtraEditors
             End Get
         End Property
 
-        Protected Overridable ReadOnly Property LinkColor As Color
-            Get
-                Return Color.FromArgb(0, 102, 204)
-            End Get
-        End Property
+        Private Shared ReadOnly LinkColor As Color = Color.FromArgb(0, 102, 204)
 
         Private Function LayOutText(g As Graphics, width As Integer, ByRef size As Size) As List(Of FormattedText.Piece)
             Dim trim = Appearance.Options.UseTextOptions AndAlso Appearance.TextOptions.Trimming <> Trimming.None AndAlso Appearance.TextOptions.Trimming <> Trimming.Default

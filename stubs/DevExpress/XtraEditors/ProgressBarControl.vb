@@ -3,7 +3,7 @@
 Imports DevExpress.XtraEditors.Repository
 
 Namespace DevExpress.XtraEditors
-    Public Class ProgressBarControl
+    Friend Class ProgressBarControl
         Inherits BaseEdit
 
         Friend Sub New(properties As RepositoryItemProgressBar)

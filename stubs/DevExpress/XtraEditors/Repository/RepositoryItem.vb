@@ -41,7 +41,7 @@ Namespace DevExpress.XtraEditors.Repository
         End Sub
 
         ''' <summary>A new editor control that uses this item as its Properties.</summary>
-        Public Overridable Function CreateEditor() As BaseEdit
+        Friend Overridable Function CreateEditor() As BaseEdit
             Return New BaseEdit(Me)
         End Function
 
@@ -77,7 +77,7 @@ Namespace DevExpress.XtraEditors.Repository
             End Set
         End Property
 
-        Public Overrides Function CreateEditor() As BaseEdit
+        Friend Overrides Function CreateEditor() As BaseEdit
             Return New TextEdit(Me)
         End Function
     End Class
@@ -106,7 +106,7 @@ Namespace DevExpress.XtraEditors.Repository
             End Set
         End Property
 
-        Public Overrides Function CreateEditor() As BaseEdit
+        Friend Overrides Function CreateEditor() As BaseEdit
             Return New MemoEdit(Me)
         End Function
     End Class
@@ -154,7 +154,7 @@ Namespace DevExpress.XtraEditors.Repository
             RaiseEvent CheckedChanged(editor, e)
         End Sub
 
-        Public Overrides Function CreateEditor() As BaseEdit
+        Friend Overrides Function CreateEditor() As BaseEdit
             Return New CheckEdit(Me)
         End Function
     End Class
@@ -188,7 +188,7 @@ Namespace DevExpress.XtraEditors.Repository
             RaiseEvent SelectedIndexChanged(editor, e)
         End Sub
 
-        Public Overrides Function CreateEditor() As BaseEdit
+        Friend Overrides Function CreateEditor() As BaseEdit
             Return New ComboBoxEdit(Me)
         End Function
     End Class
@@ -238,7 +238,7 @@ Namespace DevExpress.XtraEditors.Repository
             End Set
         End Property
 
-        Public Overrides Function CreateEditor() As BaseEdit
+        Friend Overrides Function CreateEditor() As BaseEdit
             Return New ProgressBarControl(Me)
         End Function
     End Class
@@ -290,7 +290,7 @@ Namespace DevExpress.XtraEditors.Repository
             End Set
         End Property
 
-        Public Overrides Function CreateEditor() As BaseEdit
+        Friend Overrides Function CreateEditor() As BaseEdit
             Return New SpinEdit(Me)
         End Function
     End Class
@@ -330,7 +330,7 @@ Namespace DevExpress.XtraEditors.Repository
             End Set
         End Property
 
-        Public Overrides Function CreateEditor() As BaseEdit
+        Friend Overrides Function CreateEditor() As BaseEdit
             Return New PictureEdit(Me)
         End Function
     End Class
