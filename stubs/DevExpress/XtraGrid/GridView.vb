@@ -83,22 +83,14 @@ Namespace DevExpress.XtraGrid.Views.Grid
             End Get
         End Property
 
-        ''' <summary>Holds back the columns and options until EndUpdate.</summary>
-        Public Sub BeginUpdate()
+        ''' <summary>Holds back the columns and options until EndUpdate (also the designer's BeginInit/EndInit).</summary>
+        Public Sub BeginUpdate() Implements ISupportInitialize.BeginInit
             _updateCount += 1
         End Sub
 
-        Public Sub EndUpdate()
+        Public Sub EndUpdate() Implements ISupportInitialize.EndInit
             _updateCount = Math.Max(0, _updateCount - 1)
             If _updateCount = 0 Then Rebuild()
-        End Sub
-
-        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
-            BeginUpdate()
-        End Sub
-
-        Public Sub EndInit() Implements ISupportInitialize.EndInit
-            EndUpdate()
         End Sub
 
         ''' <summary>Reads the rows from the data source again.</summary>

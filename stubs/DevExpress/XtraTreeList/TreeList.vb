@@ -112,24 +112,16 @@ Namespace DevExpress.XtraTreeList
             End Set
         End Property
 
-        Public Sub BeginUpdate()
+        Public Sub BeginUpdate() Implements ISupportInitialize.BeginInit
             _updateCount += 1
         End Sub
 
-        Public Sub EndUpdate()
+        Public Sub EndUpdate() Implements ISupportInitialize.EndInit
             _updateCount = Math.Max(0, _updateCount - 1)
             If _updateCount = 0 Then
                 ApplyOptions()
                 OnColumnsChanged()
             End If
-        End Sub
-
-        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
-            BeginUpdate()
-        End Sub
-
-        Public Sub EndInit() Implements ISupportInitialize.EndInit
-            EndUpdate()
         End Sub
 
         ''' <summary>Builds the nodes from the data source again (all closed).</summary>
