@@ -48,10 +48,20 @@ Namespace DevExpress.XtraEditors
         ''' <summary>Raised whenever EditValue changes, by code or by the user.</summary>
         Public Event EditValueChanged As EventHandler
 
-        Protected Overridable Sub OnEditValueChanged(e As EventArgs)
+        Private Sub OnEditValueChanged(e As EventArgs)
             RaiseEvent EditValueChanged(Me, e)
             _properties.RaiseEditValueChanged(Me, e)
         End Sub
+
+        ''' <summary>EditValue converted, or the fallback when it is empty or cannot be converted.</summary>
+        Friend Function EditValueAs(Of T)(convert As Func(Of Object, T), fallback As T) As T
+            If _editValue Is Nothing OrElse TypeOf _editValue Is DBNull Then Return fallback
+            Try
+                Return convert(_editValue)
+            Catch ex As Exception When TypeOf ex Is FormatException OrElse TypeOf ex Is InvalidCastException OrElse TypeOf ex Is OverflowException
+                Return fallback
+            End Try
+        End Function
 
         ''' <summary>True while EditValue is being pushed into the hosted control.</summary>
         Friend ReadOnly Property ShowingValue As Boolean
@@ -107,6 +117,25 @@ Namespace DevExpress.XtraEditors
             Controls.Add(control)
             ApplyProperties()
             ShowEditValue()
+        End Sub
+
+        ''' <summary>Whether a hosted control that does not fill the editor takes its whole height (else it keeps its
+        ''' own height, centred).</summary>
+        Friend Overridable ReadOnly Property IsMultiline As Boolean
+            Get
+                Return False
+            End Get
+        End Property
+
+        Protected Overrides Sub OnLayout(e As LayoutEventArgs)
+            MyBase.OnLayout(e)
+            If _inner Is Nothing OrElse _inner.Dock <> DockStyle.None Then Return
+            ' Set, not docked: Mono's TextBox takes back its last set height when its handle is created.
+            If IsMultiline Then
+                _inner.Bounds = ClientRectangle
+            Else
+                _inner.SetBounds(0, Math.Max(0, (ClientSize.Height - _inner.Height) \ 2), ClientSize.Width, _inner.Height)
+            End If
         End Sub
 
         Private Function Translate(e As MouseEventArgs) As MouseEventArgs

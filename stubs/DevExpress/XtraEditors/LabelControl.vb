@@ -83,20 +83,14 @@ Namespace DevExpress.XtraEditors
                 Return _toolTipController
             End Get
             Set(value As ToolTipController)
-                If _toolTipController IsNot value Then EffectiveController.SetToolTip(Me, Nothing)
+                If _toolTipController IsNot value Then ToolTipController.Show(_toolTipController, Me, Nothing)
                 _toolTipController = value
                 UpdateToolTip()
             End Set
         End Property
 
-        Private ReadOnly Property EffectiveController As ToolTipController
-            Get
-                Return If(_toolTipController, ToolTipController.DefaultController)
-            End Get
-        End Property
-
         Private Sub UpdateToolTip()
-            EffectiveController.SetToolTip(Me, _toolTip, _toolTipTitle)
+            ToolTipController.Show(_toolTipController, Me, _toolTip, _toolTipTitle)
         End Sub
 
         Friend ReadOnly Property TextFont As Font
@@ -111,11 +105,7 @@ Namespace DevExpress.XtraEditors
             End Get
         End Property
 
-        Protected Overridable ReadOnly Property LinkColor As Color
-            Get
-                Return Color.FromArgb(0, 102, 204)
-            End Get
-        End Property
+        Private Shared ReadOnly LinkColor As Color = Color.FromArgb(0, 102, 204)
 
         Private Function LayOutText(g As Graphics, width As Integer, ByRef size As Size) As List(Of FormattedText.Piece)
             Dim trim = Appearance.Options.UseTextOptions AndAlso Appearance.TextOptions.Trimming <> Trimming.None AndAlso Appearance.TextOptions.Trimming <> Trimming.Default
@@ -217,7 +207,7 @@ Namespace DevExpress.XtraEditors
         End Sub
 
         Protected Overrides Sub Dispose(disposing As Boolean)
-            If disposing Then EffectiveController.SetToolTip(Me, Nothing)
+            If disposing Then ToolTipController.Show(_toolTipController, Me, Nothing)
             MyBase.Dispose(disposing)
         End Sub
     End Class

@@ -43,13 +43,7 @@ Namespace DevExpress.XtraEditors
 
         Friend Overrides Sub ShowEditValue()
             If Box Is Nothing Then Return
-            Dim v As Decimal
-            Try
-                v = If(EditValue Is Nothing OrElse TypeOf EditValue Is DBNull, 0D, Convert.ToDecimal(EditValue))
-            Catch ex As Exception When TypeOf ex Is FormatException OrElse TypeOf ex Is InvalidCastException OrElse TypeOf ex Is OverflowException
-                v = 0D
-            End Try
-            v = Clamp(v)
+            Dim v = Clamp(EditValueAs(AddressOf Convert.ToDecimal, 0D))
             If Box.Value <> v Then Box.Value = v
         End Sub
 
@@ -69,11 +63,6 @@ Namespace DevExpress.XtraEditors
             End If
             Box.ReadOnly = p.ReadOnly
             Box.InterceptArrowKeys = Not p.ReadOnly
-        End Sub
-
-        Protected Overrides Sub OnLayout(e As LayoutEventArgs)
-            MyBase.OnLayout(e)
-            If Box IsNot Nothing Then Box.SetBounds(0, Math.Max(0, (ClientSize.Height - Box.Height) \ 2), ClientSize.Width, Box.Height)
         End Sub
     End Class
 End Namespace

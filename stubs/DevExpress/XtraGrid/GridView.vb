@@ -83,22 +83,14 @@ Namespace DevExpress.XtraGrid.Views.Grid
             End Get
         End Property
 
-        ''' <summary>Holds back the columns and options until EndUpdate.</summary>
-        Public Sub BeginUpdate()
+        ''' <summary>Holds back the columns and options until EndUpdate (also the designer's BeginInit/EndInit).</summary>
+        Public Sub BeginUpdate() Implements ISupportInitialize.BeginInit
             _updateCount += 1
         End Sub
 
-        Public Sub EndUpdate()
+        Public Sub EndUpdate() Implements ISupportInitialize.EndInit
             _updateCount = Math.Max(0, _updateCount - 1)
             If _updateCount = 0 Then Rebuild()
-        End Sub
-
-        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
-            BeginUpdate()
-        End Sub
-
-        Public Sub EndInit() Implements ISupportInitialize.EndInit
-            EndUpdate()
         End Sub
 
         ''' <summary>Reads the rows from the data source again.</summary>
@@ -364,12 +356,13 @@ Namespace DevExpress.XtraGrid.Columns
     End Class
 
     Public Class GridColumnCollection
-        Inherits Collections.ObjectModel.Collection(Of GridColumn)
+        Inherits NotifyingCollection(Of GridColumn)
 
         Private ReadOnly _view As GridView
 
         Friend Sub New(view As GridView)
             _view = view
+            Changed = AddressOf view.OnColumnsChanged
         End Sub
 
         ''' <summary>Adds a shown column after the others.</summary>
@@ -378,20 +371,5 @@ Namespace DevExpress.XtraGrid.Columns
             Add(column)
             Return column
         End Function
-
-        Protected Overrides Sub InsertItem(index As Integer, item As GridColumn)
-            MyBase.InsertItem(index, item)
-            _view.OnColumnsChanged()
-        End Sub
-
-        Protected Overrides Sub RemoveItem(index As Integer)
-            MyBase.RemoveItem(index)
-            _view.OnColumnsChanged()
-        End Sub
-
-        Protected Overrides Sub ClearItems()
-            MyBase.ClearItems()
-            _view.OnColumnsChanged()
-        End Sub
     End Class
 End Namespace
