@@ -91,6 +91,28 @@ Public Class SettingsAndHelpJobsTests
     End Sub
 
     <Fact>
+    Public Sub Settings_ANumberTypedOverTheSelectedText_IsTheOneSavedOnOk()
+        Dim wndProc = GetType(Control).GetMethod("WndProc", Members)
+        UiThread.RunTask(Async Function()
+                             Using app = Await AppWindow.OpenAsync()
+                                 Await app.ClickAndAnswerAsync("bbiSettings", Function(dlg)
+                                                                                  ' Ctrl+A, then 2 typed as the keyboard sends it: key down, character, key up.
+                                                                                  Dim box = AppWindow.FindControl(Of TextBox)(AppWindow.Member(Of SpinEdit)(dlg, "spnMaxConcurrency"), Function(t) True)
+                                                                                  box.Focus()
+                                                                                  box.SelectAll()
+                                                                                  For Each msg In {&H100, &H102, &H101}
+                                                                                      wndProc.Invoke(box, {Message.Create(box.Handle, msg, New IntPtr(AscW("2"c)), IntPtr.Zero)})
+                                                                                  Next
+                                                                                  Assert.Equal("2", box.Text)
+                                                                                  AppWindow.Member(Of SimpleButton)(dlg, "btnOk").PerformClick()
+                                                                                  Return ""
+                                                                              End Function)
+                                 Assert.Equal(2, UserSettingsService.Load(Nothing).MaxConcurrency)
+                             End Using
+                         End Function)
+    End Sub
+
+    <Fact>
     Public Sub HelpAndAboutLinks_HandTheUrlToTheOpener_OrShowTheProgramsMessageWithoutOne()
         UiThread.RunTask(Async Function()
                              Using app = Await AppWindow.OpenAsync()

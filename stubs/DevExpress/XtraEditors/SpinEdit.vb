@@ -28,6 +28,9 @@ Namespace DevExpress.XtraEditors
         ''' <summary>The number shown, kept within MinValue..MaxValue (whole when IsFloatValue is off).</summary>
         Public Property Value As Decimal
             Get
+                ' Mono's NumericUpDown can miss a number typed over its selected text; the text shown is committed when read.
+                Dim typed As Decimal
+                If Decimal.TryParse(Box.Text, typed) Then Me.Value = typed
                 Return Box.Value
             End Get
             Set(value As Decimal)
