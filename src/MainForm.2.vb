@@ -496,6 +496,8 @@ Partial Public Class MainForm
         If _gridBoldFont IsNot Nothing Then _gridBoldFont.Dispose()
         If _treeSiteFont IsNot Nothing Then _treeSiteFont.Dispose()
         If _treeHeadingBoldFont IsNot Nothing Then _treeHeadingBoldFont.Dispose()
+        If _tooltipFont IsNot Nothing Then _tooltipFont.Dispose()
+        If _tooltipTitleFont IsNot Nothing Then _tooltipTitleFont.Dispose()
     End Sub
 
     ' ==================== 解析結果結合比較グリッドの設定 ====================
