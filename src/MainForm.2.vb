@@ -10,7 +10,7 @@ Imports SerpHeadingAnalyzer.Services
 Partial Public Class MainForm
     Inherits XtraForm
 
-    ' ==================== ConfigureUi 用パレット色 ====================
+    ' ==================== パレット色 ====================
 
     Private Shared ReadOnly ColorPrimaryMain As Color = Color.FromArgb(27, 58, 92)
     Private Shared ReadOnly ColorAccentBlue As Color = Color.FromArgb(59, 110, 165)
@@ -467,7 +467,7 @@ Partial Public Class MainForm
         barManager.SetPopupContextMenu(txtManualUrls, popupManualUrls)
     End Sub
 
-    ' ==================== ConfigureUi 用ツールチップ設定処理 ====================
+    ' ==================== ツールチップ設定処理 ====================
 
     Private Sub ConfigureAllTooltips()
         SetButtonTooltip(btnGoogleSearch, "Google検索を実行", "入力したキーワードで左側の内蔵ブラウザにGoogle検索結果を表示します（Enterキーでも実行できます）。")
@@ -482,7 +482,7 @@ Partial Public Class MainForm
         btn.ToolTip = description
     End Sub
 
-    ' ==================== ConfigureUi 用セルフォント初期化・解放処理 ====================
+    ' ==================== セルフォント初期化・解放処理 ====================
 
     Private Sub InitializeCellFonts()
         _gridBoldFont = New Font("Yu Gothic UI", 9.0F, FontStyle.Bold)
