@@ -14,7 +14,7 @@ Public Class AboutForm
             lblVersion.Text = $"バージョン {assemblyVersion.Major}.{assemblyVersion.Minor}.{assemblyVersion.Build}"
         End If
 
-        picIcon.SvgImage = SvgIconProvider.GetIcon("search", "#3B6EA5")
+        picIcon.SvgImage = SvgIconProvider.GetIcon("search", SvgIconProvider.HexAccentBlue)
         picIcon.SvgImageColorizationMode = SvgImageColorizationMode.Default
     End Sub
 

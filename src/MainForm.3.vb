@@ -364,31 +364,31 @@ Partial Public Class MainForm
         If tabResults.SelectedTabPage Is pageComparison Then
             bbiSaveCurrentTab.Caption = "一覧をCSV保存"
             bbiSaveCurrentTab.Hint = "一覧比較テーブルをExcelでそのまま開けるCSVファイルとして保存します。"
-            SetBarItemIcon(bbiSaveCurrentTab, "csv", "#2D7D7B")
+            SetBarItemIcon(bbiSaveCurrentTab, "csv", SvgIconProvider.HexAccentTeal)
             bbiCopyCurrentTab.Caption = "表コピー"
             bbiCopyCurrentTab.Hint = "一覧比較テーブルをExcel貼付用の形式でコピーします。"
-            SetBarItemIcon(bbiCopyCurrentTab, "copy", "#000000")
+            SetBarItemIcon(bbiCopyCurrentTab, "copy", SvgIconProvider.HexStandard)
         ElseIf tabResults.SelectedTabPage Is pageHeadings Then
             bbiSaveCurrentTab.Caption = "見出しCSV保存"
             bbiSaveCurrentTab.Hint = "全サイトのH1〜H3見出し一覧をCSVファイルとして保存します。"
-            SetBarItemIcon(bbiSaveCurrentTab, "csv", "#2D7D7B")
+            SetBarItemIcon(bbiSaveCurrentTab, "csv", SvgIconProvider.HexAccentTeal)
             bbiCopyCurrentTab.Caption = "Markdownコピー"
             bbiCopyCurrentTab.Hint = "全サイトのH1〜H3見出し階層をMarkdown形式でコピーします。"
-            SetBarItemIcon(bbiCopyCurrentTab, "markdown", "#3B6EA5")
+            SetBarItemIcon(bbiCopyCurrentTab, "markdown", SvgIconProvider.HexAccentBlue)
         ElseIf tabResults.SelectedTabPage Is pageWordFreq Then
             bbiSaveCurrentTab.Caption = "頻出語CSV保存"
             bbiSaveCurrentTab.Hint = "頻出語（共起語候補）TOP50ランキングをCSVファイルとして保存します。"
-            SetBarItemIcon(bbiSaveCurrentTab, "csv", "#2D7D7B")
+            SetBarItemIcon(bbiSaveCurrentTab, "csv", SvgIconProvider.HexAccentTeal)
             bbiCopyCurrentTab.Caption = "ランキングコピー"
             bbiCopyCurrentTab.Hint = "頻出語ランキングをExcel貼付用の形式でコピーします。"
-            SetBarItemIcon(bbiCopyCurrentTab, "copy", "#000000")
+            SetBarItemIcon(bbiCopyCurrentTab, "copy", SvgIconProvider.HexStandard)
         Else
             bbiSaveCurrentTab.Caption = "構成案を保存"
             bbiSaveCurrentTab.Hint = "記事構成案たたき台をMarkdownまたはテキストファイルとして保存します。"
-            SetBarItemIcon(bbiSaveCurrentTab, "save", "#2D7D7B")
+            SetBarItemIcon(bbiSaveCurrentTab, "save", SvgIconProvider.HexAccentTeal)
             bbiCopyCurrentTab.Caption = "構成案コピー"
             bbiCopyCurrentTab.Hint = "記事構成案たたき台の全文をコピーします。"
-            SetBarItemIcon(bbiCopyCurrentTab, "copy", "#000000")
+            SetBarItemIcon(bbiCopyCurrentTab, "copy", SvgIconProvider.HexStandard)
         End If
     End Sub
 

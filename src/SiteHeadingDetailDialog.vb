@@ -75,9 +75,9 @@ Public Class SiteHeadingDetailDialog
         Dim ic = AppIconHelper.LoadAppIcon()
         If ic IsNot Nothing Then Icon = ic
         _boldFont = New Font("Yu Gothic UI", 9.0F, FontStyle.Bold)
-        SetButtonIcon(btnOpenBrowser, "external", "#3B6EA5")
-        SetButtonIcon(btnCopyUrl, "link", "#000000")
-        SetButtonIcon(btnCopyMarkdown, "markdown", "#3B6EA5")
+        SetButtonIcon(btnOpenBrowser, "external", SvgIconProvider.HexAccentBlue)
+        SetButtonIcon(btnCopyUrl, "link", SvgIconProvider.HexStandard)
+        SetButtonIcon(btnCopyMarkdown, "markdown", SvgIconProvider.HexAccentBlue)
     End Sub
 
     ''' <summary>
