@@ -72,8 +72,8 @@ Public Class SiteHeadingDetailDialog
     ''' アプリアイコンとフォント、SVGボタンアイコンを設定する
     ''' </summary>
     Private Sub ConfigureAppearance()
-        Dim ic = AppIconHelper.LoadAppIcon()
-        If ic IsNot Nothing Then Icon = ic
+        Dim appIcon = AppIconHelper.LoadAppIcon()
+        If appIcon IsNot Nothing Then Icon = appIcon
         _boldFont = New Font("Yu Gothic UI", 9.0F, FontStyle.Bold)
         SetButtonIcon(btnOpenBrowser, "external", SvgIconProvider.HexAccentBlue)
         SetButtonIcon(btnCopyUrl, "link", SvgIconProvider.HexStandard)
@@ -111,31 +111,31 @@ Public Class SiteHeadingDetailDialog
             treeSiteHeadings.OptionsView.EnableAppearanceEvenRow = True
 
             ' タグ列
-            Dim pColTag = treeSiteHeadings.Columns.Add()
-            pColTag.FieldName = "TagLabel"
-            pColTag.Caption = "タグ"
-            pColTag.Width = 76
-            pColTag.MinWidth = 60
-            pColTag.VisibleIndex = 0
+            Dim tagColumn = treeSiteHeadings.Columns.Add()
+            tagColumn.FieldName = "TagLabel"
+            tagColumn.Caption = "タグ"
+            tagColumn.Width = 76
+            tagColumn.MinWidth = 60
+            tagColumn.VisibleIndex = 0
 
             ' 見出しテキスト列
-            Dim pColText = treeSiteHeadings.Columns.Add()
-            pColText.FieldName = "HeadingText"
-            pColText.Caption = "見出しテキスト"
-            pColText.Width = 520
-            pColText.VisibleIndex = 1
+            Dim headingColumn = treeSiteHeadings.Columns.Add()
+            headingColumn.FieldName = "HeadingText"
+            headingColumn.Caption = "見出しテキスト"
+            headingColumn.Width = 520
+            headingColumn.VisibleIndex = 1
 
             ' 文字数列
-            Dim pColCount = treeSiteHeadings.Columns.Add()
-            pColCount.FieldName = "CharCount"
-            pColCount.Caption = "文字数"
-            pColCount.Width = 74
-            pColCount.MinWidth = 64
-            pColCount.VisibleIndex = 2
-            pColCount.Format.FormatType = FormatType.Numeric
-            pColCount.Format.FormatString = "n0"
-            pColCount.AppearanceCell.TextOptions.HAlignment = HorzAlignment.Far
-            pColCount.AppearanceCell.Options.UseTextOptions = True
+            Dim charCountColumn = treeSiteHeadings.Columns.Add()
+            charCountColumn.FieldName = "CharCount"
+            charCountColumn.Caption = "文字数"
+            charCountColumn.Width = 74
+            charCountColumn.MinWidth = 64
+            charCountColumn.VisibleIndex = 2
+            charCountColumn.Format.FormatType = FormatType.Numeric
+            charCountColumn.Format.FormatString = "n0"
+            charCountColumn.AppearanceCell.TextOptions.HAlignment = HorzAlignment.Far
+            charCountColumn.AppearanceCell.Options.UseTextOptions = True
         Finally
             treeSiteHeadings.EndUpdate()
         End Try
@@ -197,24 +197,24 @@ Public Class SiteHeadingDetailDialog
 
         ' IDs start at 1 because 0 is the tree's RootValue and means "no parent". h1Id and
         ' h2Id stay 0 until a heading of that level has been seen.
-        Dim currentId As Integer = 1, h1Id As Integer = 0, h2Id As Integer = 0
+        Dim nextId As Integer = 1, h1Id As Integer = 0, h2Id As Integer = 0
 
         For Each h In page.Headings
-            Dim currentId_val As Integer = currentId
-            currentId += 1
+            Dim nodeId As Integer = nextId
+            nextId += 1
 
             Dim parentId As Integer
             Select Case h.Level
                 Case 1
                     parentId = 0
-                    h1Id = currentId_val
+                    h1Id = nodeId
                     ' Pointing h2Id at the new H1 makes an H3 directly under this H1 attach to
                     ' it. It also keeps an H2 from the previous H1 from being reused.
-                    h2Id = currentId_val
+                    h2Id = nodeId
                 Case 2
                     ' An H2 before any H1 gets parent 0 and shows at root level.
                     parentId = h1Id
-                    h2Id = currentId_val
+                    h2Id = nodeId
                 Case Else
                     ' Covers H3 and any other level. It hangs under the latest H2, or under
                     ' the latest H1 when no H2 followed it. Before any H1 or H2 the parent is
@@ -224,7 +224,7 @@ Public Class SiteHeadingDetailDialog
             End Select
 
             nodes.Add(New HeadingTreeNode With {
-                .NodeId = currentId_val,
+                .NodeId = nodeId,
                 .ParentId = parentId,
                 .Rank = page.Rank,
                 .TagLabel = h.TagName,
@@ -240,17 +240,17 @@ Public Class SiteHeadingDetailDialog
     Private Sub treeSiteHeadings_NodeCellStyle(sender As Object, e As GetCustomNodeCellStyleEventArgs) Handles treeSiteHeadings.NodeCellStyle
         ' Only the exact labels H1, H2 and H3 are styled; any other label keeps the default
         ' look.
-        Dim pTagLabel As String = TryCast(e.Node.GetValue("TagLabel"), String)
-        If Not String.IsNullOrEmpty(pTagLabel) Then
-            If pTagLabel = "H1" Then
+        Dim tagLabel As String = TryCast(e.Node.GetValue("TagLabel"), String)
+        If Not String.IsNullOrEmpty(tagLabel) Then
+            If tagLabel = "H1" Then
                 ' One font instance is shared by every H1/H2 cell. It must not be disposed per
                 ' cell; OnFormClosed releases it.
                 e.Appearance.Font = _boldFont
                 e.Appearance.ForeColor = Color.FromArgb(59, 110, 165)
-            ElseIf pTagLabel = "H2" Then
+            ElseIf tagLabel = "H2" Then
                 e.Appearance.Font = _boldFont
                 e.Appearance.ForeColor = Color.FromArgb(15, 23, 42)
-            ElseIf pTagLabel = "H3" Then
+            ElseIf tagLabel = "H3" Then
                 e.Appearance.ForeColor = Color.FromArgb(71, 85, 105)
             End If
         End If
@@ -258,18 +258,18 @@ Public Class SiteHeadingDetailDialog
 
     Private Sub btnOpenBrowser_Click(sender As Object, e As EventArgs) Handles btnOpenBrowser.Click
         If _page Is Nothing OrElse String.IsNullOrWhiteSpace(_page.Url) Then Return
-        Dim pUri As Uri = Nothing
+        Dim parsedUri As Uri = Nothing
         ' Only absolute http or https URLs are passed to the shell. Anything else is ignored
         ' without a message.
-        If Not Uri.TryCreate(_page.Url, UriKind.Absolute, pUri) OrElse
-           (pUri.Scheme <> Uri.UriSchemeHttp AndAlso pUri.Scheme <> Uri.UriSchemeHttps) Then Return
+        If Not Uri.TryCreate(_page.Url, UriKind.Absolute, parsedUri) OrElse
+           (parsedUri.Scheme <> Uri.UriSchemeHttp AndAlso parsedUri.Scheme <> Uri.UriSchemeHttps) Then Return
         Try
-            Dim pInfo As New ProcessStartInfo(_page.Url) With {.UseShellExecute = True}
+            Dim startInfo As New ProcessStartInfo(_page.Url) With {.UseShellExecute = True}
             ' Mono on Linux looks up xdg-open for a URL but never runs it ("file not found"), so it is named there.
-            If Environment.OSVersion.Platform = PlatformID.Unix Then pInfo = New ProcessStartInfo("xdg-open", """" & _page.Url & """")
+            If Environment.OSVersion.Platform = PlatformID.Unix Then startInfo = New ProcessStartInfo("xdg-open", """" & _page.Url & """")
             ' Process.Start can return Nothing when no new process is created. Using accepts
             ' that and otherwise releases the handle at once.
-            Using Process.Start(pInfo)
+            Using Process.Start(startInfo)
             End Using
         Catch ex As Exception
             XtraMessageBox.Show(Me, "既定のWebブラウザを開けませんでした。" & vbCrLf & "URL：" & _page.Url & vbCrLf & "詳細：" & ex.Message, "ブラウザ起動エラー", MessageBoxButtons.OK, MessageBoxIcon.Warning)
@@ -292,12 +292,12 @@ Public Class SiteHeadingDetailDialog
     Private Sub btnCopyMarkdown_Click(sender As Object, e As EventArgs) Handles btnCopyMarkdown.Click
         If _page Is Nothing Then Return
 
-        Dim pMarkdown = ExportService.BuildSingleSiteHeadingsMarkdown(_page)
+        Dim markdown = ExportService.BuildSingleSiteHeadingsMarkdown(_page)
         ' An empty result leaves the clipboard and the feedback label untouched.
-        If String.IsNullOrWhiteSpace(pMarkdown) Then Return
+        If String.IsNullOrWhiteSpace(markdown) Then Return
 
         Try
-            Clipboard.SetText(pMarkdown)
+            Clipboard.SetText(markdown)
             lblCopyFeedback.Text = "見出し構成をMarkdown形式でコピーしました。"
         Catch ex As Exception
             XtraMessageBox.Show(Me, ErrorMessageHelper.BuildClipboardErrorMessage("コピー", ex), "コピーエラー", MessageBoxButtons.OK, MessageBoxIcon.Warning)
