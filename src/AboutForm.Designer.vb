@@ -135,7 +135,7 @@ Partial Class AboutForm
         lblVersion.AutoSizeMode = DevExpress.XtraEditors.LabelAutoSizeMode.Vertical
         lblVersion.Margin = New Padding(0)
         lblVersion.Appearance.Font = New Font("Yu Gothic UI", 9F, FontStyle.Regular)
-        lblVersion.Appearance.ForeColor = Color.FromArgb(CByte(100), CByte(116), CByte(139))
+        lblVersion.Appearance.ForeColor = Color.FromArgb(100, 116, 139)
         lblVersion.Appearance.Options.UseFont = True
         lblVersion.Appearance.Options.UseForeColor = True
         ' 
@@ -201,7 +201,7 @@ Partial Class AboutForm
         lblCopyright.AutoSizeMode = DevExpress.XtraEditors.LabelAutoSizeMode.Vertical
         lblCopyright.Margin = New Padding(0)
         lblCopyright.Appearance.Font = New Font("Yu Gothic UI", 8.5F)
-        lblCopyright.Appearance.ForeColor = Color.FromArgb(CByte(100), CByte(116), CByte(139))
+        lblCopyright.Appearance.ForeColor = Color.FromArgb(100, 116, 139)
         lblCopyright.Appearance.Options.UseFont = True
         lblCopyright.Appearance.Options.UseForeColor = True
         ' 

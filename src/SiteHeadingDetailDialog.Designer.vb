@@ -78,13 +78,13 @@ Partial Class SiteHeadingDetailDialog
         CType(Me.treeSiteHeadings, ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.pnlFooter, ComponentModel.ISupportInitialize).BeginInit()
         Me.tblRoot.SuspendLayout()
-        CType(Me.pnlHeader, Control).SuspendLayout()
+        Me.pnlHeader.SuspendLayout()
         Me.tblHeader.SuspendLayout()
-        CType(Me.pnlMeta, Control).SuspendLayout()
+        Me.pnlMeta.SuspendLayout()
         Me.tblMeta.SuspendLayout()
         Me.tblUrlRow.SuspendLayout()
-        CType(Me.pnlHeadingsArea, Control).SuspendLayout()
-        CType(Me.pnlFooter, Control).SuspendLayout()
+        Me.pnlHeadingsArea.SuspendLayout()
+        Me.pnlFooter.SuspendLayout()
         Me.tblFooter.SuspendLayout()
         Me.SuspendLayout()
         '
@@ -106,12 +106,12 @@ Partial Class SiteHeadingDetailDialog
         '
         'pnlHeader
         '
-        CType(Me.pnlHeader, Control).Dock = DockStyle.Fill
+        Me.pnlHeader.Dock = DockStyle.Fill
         Me.pnlHeader.AutoSize = True
         Me.pnlHeader.AutoSizeMode = Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.pnlHeader.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
-        CType(Me.pnlHeader, Control).Margin = New Padding(0)
-        CType(Me.pnlHeader, Control).Controls.Add(Me.tblHeader)
+        Me.pnlHeader.Margin = New Padding(0)
+        Me.pnlHeader.Controls.Add(Me.tblHeader)
         '
         'tblHeader
         '
@@ -131,9 +131,9 @@ Partial Class SiteHeadingDetailDialog
         'lblHeaderMeta
         '
         Me.lblHeaderMeta.Text = "順位・ドメイン・ステータス"
-        CType(Me.lblHeaderMeta, Control).Dock = DockStyle.Fill
+        Me.lblHeaderMeta.Dock = DockStyle.Fill
         Me.lblHeaderMeta.AutoSizeMode = DevExpress.XtraEditors.LabelAutoSizeMode.Vertical
-        CType(Me.lblHeaderMeta, Control).Margin = New Padding(0, 0, 0, 3)
+        Me.lblHeaderMeta.Margin = New Padding(0, 0, 0, 3)
         Me.lblHeaderMeta.Appearance.Font = New Font("Yu Gothic UI", 8.5!, FontStyle.Regular)
         Me.lblHeaderMeta.Appearance.ForeColor = Color.FromArgb(CType(CType(100, Byte), Integer), CType(CType(116, Byte), Integer), CType(CType(139, Byte), Integer))
         Me.lblHeaderMeta.Appearance.Options.UseFont = True
@@ -142,9 +142,9 @@ Partial Class SiteHeadingDetailDialog
         'lblHeaderTitle
         '
         Me.lblHeaderTitle.Text = "ページタイトル"
-        CType(Me.lblHeaderTitle, Control).Dock = DockStyle.Fill
+        Me.lblHeaderTitle.Dock = DockStyle.Fill
         Me.lblHeaderTitle.AutoSizeMode = DevExpress.XtraEditors.LabelAutoSizeMode.Vertical
-        CType(Me.lblHeaderTitle, Control).Margin = New Padding(0)
+        Me.lblHeaderTitle.Margin = New Padding(0)
         Me.lblHeaderTitle.Appearance.Font = New Font("Yu Gothic UI", 10.5!, FontStyle.Bold)
         Me.lblHeaderTitle.Appearance.TextOptions.WordWrap = DevExpress.Utils.WordWrap.Wrap
         Me.lblHeaderTitle.Appearance.Options.UseFont = True
@@ -152,12 +152,12 @@ Partial Class SiteHeadingDetailDialog
         '
         'pnlMeta
         '
-        CType(Me.pnlMeta, Control).Dock = DockStyle.Fill
+        Me.pnlMeta.Dock = DockStyle.Fill
         Me.pnlMeta.AutoSize = True
         Me.pnlMeta.AutoSizeMode = Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.pnlMeta.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
-        CType(Me.pnlMeta, Control).Margin = New Padding(0)
-        CType(Me.pnlMeta, Control).Controls.Add(Me.tblMeta)
+        Me.pnlMeta.Margin = New Padding(0)
+        Me.pnlMeta.Controls.Add(Me.tblMeta)
         '
         'tblMeta
         '
@@ -178,7 +178,7 @@ Partial Class SiteHeadingDetailDialog
         'lblUrlCaption
         '
         Me.lblUrlCaption.Text = "URL"
-        CType(Me.lblUrlCaption, Control).Margin = New Padding(0, 0, 0, 2)
+        Me.lblUrlCaption.Margin = New Padding(0, 0, 0, 2)
         Me.lblUrlCaption.Appearance.Font = New Font("Yu Gothic UI", 8.5!, FontStyle.Bold)
         Me.lblUrlCaption.Appearance.Options.UseFont = True
         '
@@ -201,29 +201,29 @@ Partial Class SiteHeadingDetailDialog
         '
         'txtUrl
         '
-        CType(Me.txtUrl, Control).Anchor = CType((AnchorStyles.Left Or AnchorStyles.Right), AnchorStyles)
-        CType(Me.txtUrl, Control).Margin = New Padding(0, 0, 6, 0)
+        Me.txtUrl.Anchor = CType((AnchorStyles.Left Or AnchorStyles.Right), AnchorStyles)
+        Me.txtUrl.Margin = New Padding(0, 0, 6, 0)
         Me.txtUrl.Properties.ReadOnly = True
         '
         'btnOpenBrowser
         '
         Me.btnOpenBrowser.Text = "ブラウザで開く"
-        CType(Me.btnOpenBrowser, Control).Size = New Size(146, 28)
-        CType(Me.btnOpenBrowser, Control).Margin = New Padding(0, 0, 6, 0)
+        Me.btnOpenBrowser.Size = New Size(146, 28)
+        Me.btnOpenBrowser.Margin = New Padding(0, 0, 6, 0)
         '
         'btnCopyUrl
         '
         Me.btnCopyUrl.Text = "URLコピー"
-        CType(Me.btnCopyUrl, Control).Size = New Size(124, 28)
-        CType(Me.btnCopyUrl, Control).Margin = New Padding(0)
+        Me.btnCopyUrl.Size = New Size(124, 28)
+        Me.btnCopyUrl.Margin = New Padding(0)
         '
         'lblMetricsSummary
         '
         Me.lblMetricsSummary.AllowHtmlString = True
-        CType(Me.lblMetricsSummary, Control).Dock = DockStyle.Fill
+        Me.lblMetricsSummary.Dock = DockStyle.Fill
         Me.lblMetricsSummary.AutoSizeMode = DevExpress.XtraEditors.LabelAutoSizeMode.Vertical
-        CType(Me.lblMetricsSummary, Control).Margin = New Padding(0, 0, 0, 8)
-        CType(Me.lblMetricsSummary, Control).Padding = New Padding(2, 4, 2, 4)
+        Me.lblMetricsSummary.Margin = New Padding(0, 0, 0, 8)
+        Me.lblMetricsSummary.Padding = New Padding(2, 4, 2, 4)
         Me.lblMetricsSummary.Appearance.Font = New Font("Yu Gothic UI", 9.0!)
         Me.lblMetricsSummary.Appearance.TextOptions.WordWrap = DevExpress.Utils.WordWrap.Wrap
         Me.lblMetricsSummary.Appearance.Options.UseFont = True
@@ -232,16 +232,16 @@ Partial Class SiteHeadingDetailDialog
         'lblMetaDescCaption
         '
         Me.lblMetaDescCaption.Text = "メタディスクリプション"
-        CType(Me.lblMetaDescCaption, Control).Margin = New Padding(0, 0, 0, 2)
+        Me.lblMetaDescCaption.Margin = New Padding(0, 0, 0, 2)
         Me.lblMetaDescCaption.Appearance.Font = New Font("Yu Gothic UI", 8.5!, FontStyle.Bold)
         Me.lblMetaDescCaption.Appearance.Options.UseFont = True
         '
         'txtMetaDescription
         '
-        CType(Me.txtMetaDescription, Control).Dock = DockStyle.Fill
-        CType(Me.txtMetaDescription, Control).Height = 56
-        CType(Me.txtMetaDescription, Control).MinimumSize = New Size(0, 56)
-        CType(Me.txtMetaDescription, Control).Margin = New Padding(0)
+        Me.txtMetaDescription.Dock = DockStyle.Fill
+        Me.txtMetaDescription.Height = 56
+        Me.txtMetaDescription.MinimumSize = New Size(0, 56)
+        Me.txtMetaDescription.Margin = New Padding(0)
         Me.txtMetaDescription.Properties.ReadOnly = True
         Me.txtMetaDescription.Properties.ScrollBars = Windows.Forms.ScrollBars.Vertical
         Me.txtMetaDescription.Properties.WordWrap = True
@@ -253,35 +253,35 @@ Partial Class SiteHeadingDetailDialog
         '
         'pnlHeadingsArea
         '
-        CType(Me.pnlHeadingsArea, Control).Dock = DockStyle.Fill
+        Me.pnlHeadingsArea.Dock = DockStyle.Fill
         Me.pnlHeadingsArea.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
-        CType(Me.pnlHeadingsArea, Control).Padding = New Padding(16, 6, 16, 6)
-        CType(Me.pnlHeadingsArea, Control).Margin = New Padding(0)
-        CType(Me.pnlHeadingsArea, Control).Controls.Add(Me.treeSiteHeadings)
-        CType(Me.pnlHeadingsArea, Control).Controls.Add(Me.lblHeadingsHeader)
+        Me.pnlHeadingsArea.Padding = New Padding(16, 6, 16, 6)
+        Me.pnlHeadingsArea.Margin = New Padding(0)
+        Me.pnlHeadingsArea.Controls.Add(Me.treeSiteHeadings)
+        Me.pnlHeadingsArea.Controls.Add(Me.lblHeadingsHeader)
         '
         'lblHeadingsHeader
         '
         Me.lblHeadingsHeader.Text = "見出し構成（H1〜H3）"
-        CType(Me.lblHeadingsHeader, Control).Dock = DockStyle.Top
-        CType(Me.lblHeadingsHeader, Control).Padding = New Padding(0, 0, 0, 5)
+        Me.lblHeadingsHeader.Dock = DockStyle.Top
+        Me.lblHeadingsHeader.Padding = New Padding(0, 0, 0, 5)
         Me.lblHeadingsHeader.Appearance.Font = New Font("Yu Gothic UI", 9.0!, FontStyle.Bold)
         Me.lblHeadingsHeader.Appearance.Options.UseFont = True
         '
         'treeSiteHeadings
         '
-        CType(Me.treeSiteHeadings, Control).Dock = DockStyle.Fill
-        CType(Me.treeSiteHeadings, Control).Name = "treeSiteHeadings"
+        Me.treeSiteHeadings.Dock = DockStyle.Fill
+        Me.treeSiteHeadings.Name = "treeSiteHeadings"
         '
         'pnlFooter
         '
-        CType(Me.pnlFooter, Control).Dock = DockStyle.Fill
+        Me.pnlFooter.Dock = DockStyle.Fill
         Me.pnlFooter.AutoSize = True
         Me.pnlFooter.AutoSizeMode = Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.pnlFooter.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
-        CType(Me.pnlFooter, Control).Padding = New Padding(16, 8, 16, 12)
-        CType(Me.pnlFooter, Control).Margin = New Padding(0)
-        CType(Me.pnlFooter, Control).Controls.Add(Me.tblFooter)
+        Me.pnlFooter.Padding = New Padding(16, 8, 16, 12)
+        Me.pnlFooter.Margin = New Padding(0)
+        Me.pnlFooter.Controls.Add(Me.tblFooter)
         '
         'tblFooter
         '
@@ -302,13 +302,13 @@ Partial Class SiteHeadingDetailDialog
         'btnCopyMarkdown
         '
         Me.btnCopyMarkdown.Text = "見出しをMarkdownコピー"
-        CType(Me.btnCopyMarkdown, Control).Size = New Size(216, 30)
-        CType(Me.btnCopyMarkdown, Control).Margin = New Padding(0, 0, 10, 0)
+        Me.btnCopyMarkdown.Size = New Size(216, 30)
+        Me.btnCopyMarkdown.Margin = New Padding(0, 0, 10, 0)
         '
         'lblCopyFeedback
         '
         Me.lblCopyFeedback.Text = ""
-        CType(Me.lblCopyFeedback, Control).Dock = DockStyle.Fill
+        Me.lblCopyFeedback.Dock = DockStyle.Fill
         Me.lblCopyFeedback.AutoSizeMode = DevExpress.XtraEditors.LabelAutoSizeMode.Horizontal
         Me.lblCopyFeedback.Appearance.ForeColor = Color.FromArgb(CType(CType(45, Byte), Integer), CType(CType(125, Byte), Integer), CType(CType(123, Byte), Integer))
         Me.lblCopyFeedback.Appearance.TextOptions.VAlignment = DevExpress.Utils.VertAlignment.Center
@@ -319,8 +319,8 @@ Partial Class SiteHeadingDetailDialog
         '
         Me.btnClose.Text = "閉じる"
         Me.btnClose.DialogResult = DialogResult.OK
-        CType(Me.btnClose, Control).Size = New Size(104, 30)
-        CType(Me.btnClose, Control).Margin = New Padding(0)
+        Me.btnClose.Size = New Size(104, 30)
+        Me.btnClose.Margin = New Padding(0)
         '
         'SiteHeadingDetailDialog
         '
@@ -344,19 +344,19 @@ Partial Class SiteHeadingDetailDialog
         CType(Me.pnlFooter, ComponentModel.ISupportInitialize).EndInit()
         Me.tblRoot.ResumeLayout(False)
         Me.tblRoot.PerformLayout()
-        CType(Me.pnlHeader, Control).ResumeLayout(False)
-        CType(Me.pnlHeader, Control).PerformLayout()
+        Me.pnlHeader.ResumeLayout(False)
+        Me.pnlHeader.PerformLayout()
         Me.tblHeader.ResumeLayout(False)
         Me.tblHeader.PerformLayout()
-        CType(Me.pnlMeta, Control).ResumeLayout(False)
-        CType(Me.pnlMeta, Control).PerformLayout()
+        Me.pnlMeta.ResumeLayout(False)
+        Me.pnlMeta.PerformLayout()
         Me.tblMeta.ResumeLayout(False)
         Me.tblMeta.PerformLayout()
         Me.tblUrlRow.ResumeLayout(False)
         Me.tblUrlRow.PerformLayout()
-        CType(Me.pnlHeadingsArea, Control).ResumeLayout(False)
-        CType(Me.pnlFooter, Control).ResumeLayout(False)
-        CType(Me.pnlFooter, Control).PerformLayout()
+        Me.pnlHeadingsArea.ResumeLayout(False)
+        Me.pnlFooter.ResumeLayout(False)
+        Me.pnlFooter.PerformLayout()
         Me.tblFooter.ResumeLayout(False)
         Me.tblFooter.PerformLayout()
         Me.ResumeLayout(False)
