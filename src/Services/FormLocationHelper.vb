@@ -8,13 +8,12 @@ Imports DevExpress.XtraEditors
 
 Namespace Services
 ''' <summary>
-''' Form 표시 위치 및 좌표 계산을 전담하는 클래스입니다.
-''' 프로젝트 표준 설계 원칙 3: Form 표시 위치 전담 헬퍼 클래스 위임.
+''' Works out where forms are shown and how large they are.
 ''' </summary>
 Public NotInheritable Class FormLocationHelper
 
     ''' <summary>
-    ''' Windows 10 1607 이후 지원되는 PerMonitorV2 API. Form의 창 DPI를 직접 조회합니다.
+    ''' The per-monitor (V2) API of Windows 10 1607 and later. Reads the DPI of a form's window.
     ''' </summary>
     <DllImport("user32.dll")>
     Private Shared Function GetDpiForWindow(hwnd As IntPtr) As UInteger
@@ -30,10 +29,9 @@ Public NotInheritable Class FormLocationHelper
     End Sub
 
     ''' <summary>
-    ''' Form의 현재 DPI를 반환합니다.
-    ''' DevExpress 스킨/테마 변경으로 Form.DeviceDpi가 96 초과 값으로 갱신될 수 있으며,
-    ''' 이 경우 Form.DeviceDpi를 우선합니다. DeviceDpi 가 96(기본값)이면 Win32 API
-    ''' GetDpiForWindow → Graphics.DpiX 순으로 폴백하여 실제 DPI를 검출합니다.
+    ''' Returns the form's current DPI. A DeviceDpi above 96 (for example after a DevExpress skin
+    ''' or theme change) is taken first. At 96, the default, the real DPI is looked up through
+    ''' GetDpiForWindow and then Graphics.DpiX.
     ''' </summary>
     Public Shared Function GetEffectiveDpi(form As Form) As Integer
         ' A null or disposed form reports 96, so callers always get a positive divisor.
@@ -46,7 +44,7 @@ Public NotInheritable Class FormLocationHelper
         ' DeviceDpi (Mono) the read throws a catchable exception and counts as 0.
         Dim deviceDpi As Integer = 0
         Try : deviceDpi = CObj(form).DeviceDpi : Catch : End Try
-        If deviceDpi > 96 Then
+        If deviceDpi > BaseDpi Then
             Return deviceDpi
         End If
 
@@ -83,8 +81,8 @@ Public NotInheritable Class FormLocationHelper
     End Function
 
     ''' <summary>
-    ''' 96 DPI 기준의 값을 현재 Form의 DPI로 환산합니다. auto-scale 된 DevExpress 폼에서
-    ''' 런타임 생성 픽셀 오프셋을 맞출 때 사용합니다.
+    ''' Converts a value at 96 DPI to the form's current DPI. Used for pixel offsets made at run
+    ''' time in auto-scaled DevExpress forms.
     ''' </summary>
     Public Shared Function ScaleLogicalPx(form As Form, logicalPx As Integer) As Integer
         ' CInt rounds to the nearest integer, with halves going to even. For example, 80 logical
@@ -93,11 +91,10 @@ Public NotInheritable Class FormLocationHelper
     End Function
 
     ''' <summary>
-    ''' 현재 Form의 Bounds와 DPI 및 창 상태를 UserAppSettings 객체에 저장합니다.
-    ''' 반디집처럼 최소화/최대화 상태에서는 RestoreBounds를 사용하여
-    ''' 원래 창 크기를 보존합니다.
-    ''' DPI 를 96 기준 논리 픽셀로 정규화해 저장합니다. (노트북은 DPI 가 자주
-    ''' 변하므로, Form 의 현재 DPI 로 정규화하지 않으면 듀얼 모니터 간 이동 시 좌표·크기가 왜곡될 수 있음)
+    ''' Stores the form's bounds, DPI and window state in UserAppSettings. A minimized or
+    ''' maximized form stores its RestoreBounds, so the normal size is kept. The size is stored
+    ''' in 96 DPI logical pixels, so it stays right when the window moves between monitors of
+    ''' different DPI.
     ''' </summary>
     Public Shared Sub SaveMainFormBounds(form As Form, settings As Models.UserAppSettings)
         If form Is Nothing OrElse settings Is Nothing Then
@@ -114,8 +111,8 @@ Public NotInheritable Class FormLocationHelper
             settings.HasWindowBounds = True
             ' Position stays in screen pixels, and only the size is converted to 96 DPI logical
             ' pixels. A width of 1530 at 144 DPI is saved as 1020.
-            settings.WindowX = CInt(bounds.X)
-            settings.WindowY = CInt(bounds.Y)
+            settings.WindowX = bounds.X
+            settings.WindowY = bounds.Y
             settings.WindowWidth = Math.Max(320, CInt(bounds.Width / scale))
             settings.WindowHeight = Math.Max(240, CInt(bounds.Height / scale))
             ' Sizes are already normalized, so 96 is always recorded here and restore scales by
@@ -125,10 +122,9 @@ Public NotInheritable Class FormLocationHelper
     End Sub
 
     ''' <summary>
-    ''' 저장된 창 크기(96 DPI 기준 논리 값)를 현재 Monitor DPI에 맞게 변환하여 복원합니다.
-    ''' Form.DeviceDpi는 창 이동 시 자동 업데이트되지 않으므로, GetEffectiveDpi 로
-    ''' 실제 모니터 DPI를 조회합니다. 변환 후 자동 스케일링이 추가 변환하더라도
-    ''' 배율이 상쇄되어 물리 픽셀이 저장 원본과 일치하게 됩니다.
+    ''' Restores the saved size (96 DPI logical pixels) converted to the current monitor's DPI.
+    ''' Form.DeviceDpi is not updated when the window moves, so GetEffectiveDpi reads the
+    ''' monitor's real DPI.
     ''' </summary>
     Public Shared Sub RestoreMainFormBounds(form As Form, settings As Models.UserAppSettings, defaultLogicalWidth As Integer, defaultLogicalHeight As Integer)
         If form Is Nothing Then
@@ -145,8 +141,8 @@ Public NotInheritable Class FormLocationHelper
         form.StartPosition = FormStartPosition.Manual
 
         If settings IsNot Nothing AndAlso settings.HasWindowBounds Then
-            ' 저장 DPI 대비 현재 DPI 의 크기 비율(ratio)을 계산하여 저장된 값을 변환.
-            ' 96 DPI 초과 구간의 세밀한 DPI 변화도 반영되도록 정수 배율 계단(150/175/200%)에 한정하지 않은 연속 값 사용.
+            ' The saved values are converted by the ratio of the current DPI to the saved DPI, a
+            ' continuous value rather than steps such as 150/175/200%.
             Dim savedDpi As Integer = If(settings.WindowDpi >= 72, settings.WindowDpi, CInt(BaseDpi))
             ' A saved DPI under 72 is read as 96. A width of 1020 saved at 96 and shown at 120 DPI
             ' gives a ratio of 1.25 and a width of 1275.
@@ -179,8 +175,8 @@ Public NotInheritable Class FormLocationHelper
     End Sub
 
     ''' <summary>
-    ''' 96 DPI 기준 저장 값에 변환 비율을 곱해 최종 길이를 계산합니다. NaN/무한대/음수 같은
-    ''' 비정상 값은 최소 허용길이로 대체하고, 단일 축 크기는 Short.MaxValue 로 제한합니다.
+    ''' Multiplies a length saved at 96 DPI by the conversion ratio, kept between the minimum
+    ''' length and Short.MaxValue.
     ''' </summary>
     Private Shared Function ScaleSavedLength(savedValue As Integer, ratio As Double, minValue As Integer) As Integer
         ' For example, 1020 x 1.5 = 1530. NaN or results under minValue return minValue, and
@@ -195,7 +191,7 @@ Public NotInheritable Class FormLocationHelper
         End If
     End Function
 
-    ''' <summary>화면 밖으로 벗어나지 않도록 크기를 축소하고 좌표를 보정합니다.</summary>
+    ''' <summary>Shrinks and moves the bounds so the window stays on a screen.</summary>
     Public Shared Function FormLocationAdjustment(candidate As Rectangle, minSize As Size) As Rectangle
         Dim best As Screen = FindBestIntersectingScreen(candidate)
         If best IsNot Nothing Then
@@ -221,15 +217,15 @@ Public NotInheritable Class FormLocationHelper
         Return New Rectangle(cx, cy, cappedW, cappedH)
     End Function
 
-    ''' <summary>하위 폼을 owner 창 기준 오프셋 위치(owner 가 없거나 최소화된 경우 화면 중앙)에 배치합니다.</summary>
-    Public Shared Sub ApplyChildFormLocation(child As Form, owner As Form, Optional logicalOffsetPx As Integer = 80)
+    ''' <summary>Places a child form at an offset from its owner, or centered on the screen when there is no owner or it is minimized.</summary>
+    Public Shared Sub ApplyChildFormLocation(child As Form, owner As Form, Optional logicalOffsetPx As Integer = DefaultChildOffsetAt96Dpi)
         If child Is Nothing Then
             Return
         End If
 
         child.StartPosition = FormStartPosition.Manual
         ' The offset is scaled by the child's DPI, not the owner's.
-        Dim logicalOffset As Integer = ScaleLogicalPx(child, logicalOffsetPx)
+        Dim scaledOffsetPx As Integer = ScaleLogicalPx(child, logicalOffsetPx)
 
         Dim workingArea As Rectangle
         Dim x As Integer
@@ -237,8 +233,8 @@ Public NotInheritable Class FormLocationHelper
 
         If owner IsNot Nothing AndAlso Not owner.IsDisposed AndAlso owner.WindowState <> FormWindowState.Minimized Then
             workingArea = Screen.FromControl(owner).WorkingArea
-            x = owner.Left + logicalOffset
-            y = owner.Top + logicalOffset
+            x = owner.Left + scaledOffsetPx
+            y = owner.Top + scaledOffsetPx
         Else
             ' A minimized owner gives no useful position, so the child is centered on the owner's
             ' screen.
@@ -257,8 +253,8 @@ Public NotInheritable Class FormLocationHelper
     End Sub
 
     ''' <summary>
-    ''' DevExpress SimpleButton 텍스트가 버튼 크기에 맞지 않을 때 자동으로 크기를 조정합니다.
-    ''' 텍스트 길이, 폰트 변경, 아이콘 유무와 관계없이 항상 텍스트가 완전히 표시되도록 합니다.
+    ''' Sizes a DevExpress SimpleButton to fit its text, font and icon, so the text always shows
+    ''' in full.
     ''' </summary>
     Public Shared Sub EnsureButtonTextFits(btn As SimpleButton, ownerForm As Form, Optional horizontalPaddingAt96Dpi As Integer = 28, Optional minHeightAt96Dpi As Integer = 28, Optional minWidthAt96Dpi As Integer = 0)
         If btn Is Nothing Then
@@ -314,8 +310,8 @@ Public NotInheritable Class FormLocationHelper
     End Sub
 
     ''' <summary>
-    ''' 화면과 교차하는 후보 중 교차(clipped) 면적이 가장 큰 Screen을 반환합니다.
-    ''' 후보가 여러 화면을 걸칠 때 교차 면적이 가장 큰 화면을 선택합니다.
+    ''' Returns the screen whose work area overlaps most with the top strip of the candidate, or
+    ''' Nothing when none overlaps enough.
     ''' </summary>
     Private Shared Function FindBestIntersectingScreen(candidate As Rectangle) As Screen
         ' Max(1, ...) keeps the strip non-empty for zero-size candidates. Only the top 50 pixels
