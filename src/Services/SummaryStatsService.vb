@@ -83,9 +83,8 @@ Public NotInheritable Class SummaryStatsService
             ' A failed page gets only its root node.
             If Not r.IsSuccess Then Continue For
 
-            ' Despite its name, this holds the most recent H1 node, or the page node when no H1
-            ' has appeared yet.
-            Dim lastH2Id As Integer = pageNodeId
+            ' Holds the most recent H1 node, or the page node when no H1 has appeared yet.
+            Dim lastH1Id As Integer = pageNodeId
             Dim lastH1OrH2Id As Integer = pageNodeId
 
             For Each heading As HeadingItem In r.Headings
@@ -96,17 +95,17 @@ Public NotInheritable Class SummaryStatsService
                 Select Case heading.Level
                     Case 1
                         parentId = pageNodeId
-                        lastH2Id = nodeId
+                        lastH1Id = nodeId
                         lastH1OrH2Id = nodeId
                     Case 2
                         ' An H2 nests under the latest H1, or under the page node if the page has
                         ' no H1 so far.
-                        parentId = If(lastH2Id <> pageNodeId, lastH2Id, pageNodeId)
+                        parentId = If(lastH1Id <> pageNodeId, lastH1Id, pageNodeId)
                         lastH1OrH2Id = nodeId
                     Case Else
                         ' Levels 3 and deeper all attach directly to the latest H1 or H2, with no
                         ' deeper nesting. With neither seen yet, this falls back to the page node.
-                        parentId = If(lastH1OrH2Id <> pageNodeId, lastH1OrH2Id, lastH2Id)
+                        parentId = If(lastH1OrH2Id <> pageNodeId, lastH1OrH2Id, lastH1Id)
                 End Select
 
                 nodes.Add(New HeadingTreeNode() With {
