@@ -5,7 +5,7 @@ Imports DevExpress.Utils.Svg
 
 Namespace Services
     ''' <summary>
-    ''' Bootstrap Icons-szerű outline ikonok SvgImage-ként, 24×24-es viewboxszal, színenként gyorsítótárazva.
+    ''' Outline icons in the style of Bootstrap Icons as SvgImage, on a 24×24 viewBox, cached per colour.
     ''' </summary>
     Public NotInheritable Class SvgIconProvider
         ''' <summary>
@@ -44,8 +44,8 @@ Namespace Services
             ' A null, empty or whitespace-only colour falls back to HexStandard. Surrounding
             ' spaces are trimmed, so " #B91C1C" and "#B91C1C" share one entry. Letter case is kept
             ' as given.
-            Dim key As String = If(String.IsNullOrWhiteSpace(colorHex), SvgIconProvider.HexStandard, colorHex.Trim())
-            Dim cacheKey As String = iconKey & "|" & key
+            Dim effectiveHex As String = If(String.IsNullOrWhiteSpace(colorHex), SvgIconProvider.HexStandard, colorHex.Trim())
+            Dim cacheKey As String = iconKey & "|" & effectiveHex
 
             ' Lookup, build and insert all run under one lock. Two threads asking for the same
             ' missing pair cannot both build it, but parsing happens while other callers wait.
@@ -57,7 +57,7 @@ Namespace Services
 
                 ' The colour string is placed unescaped inside attribute quotes. It must be a
                 ' value SVG accepts for stroke and fill, and it must not contain a double quote.
-                Dim body As String = GetSvgBody(iconKey, key)
+                Dim body As String = GetSvgBody(iconKey, effectiveHex)
                 ' Every icon body draws its coordinates in this 0–24 space.
                 Dim svgMarkup As String = $"<svg xmlns=""http://www.w3.org/2000/svg"" viewBox=""0 0 24 24"" width=""24"" height=""24"">{body}</svg>"
                 Dim bytes() As Byte = Encoding.UTF8.GetBytes(svgMarkup)
@@ -80,7 +80,7 @@ Namespace Services
         ''' </summary>
         Private Shared Function GetSvgBody(ByVal iconKey As String, ByVal c As String) As String
             Select Case iconKey
-                ' ── Fájl/import ──────────────────────────────────────────────
+                ' ── File / import ──────────────────────────────────────────────
                 Case "manual"
                     Return $"<path d=""M2 5.5A2.5 2.5 0 0 1 4.5 3H11a2 2 0 0 1 2 2v14.5a1.5 1.5 0 0 0-1.5-1.5H4.5A2.5 2.5 0 0 0 2 20.5z"" fill=""none"" stroke=""{c}"" stroke-width=""1.9"" stroke-linejoin=""round""/>" &
                            $"<path d=""M22 5.5A2.5 2.5 0 0 0 19.5 3H13a2 2 0 0 0-2 2v14.5a1.5 1.5 0 0 1 1.5-1.5h7a2.5 2.5 0 0 1 2.5 2.5z"" fill=""none"" stroke=""{c}"" stroke-width=""1.9"" stroke-linejoin=""round""/>"
@@ -165,7 +165,7 @@ Namespace Services
                     Return $"<line x1=""5.5"" y1=""12"" x2=""18.5"" y2=""12"" stroke=""{c}"" stroke-width=""2.1"" stroke-linecap=""round""/>" &
                            $"<polyline points=""13,6.5 18.5,12 13,17.5"" fill=""none"" stroke=""{c}"" stroke-width=""2.1"" stroke-linecap=""round"" stroke-linejoin=""round""/>"
 
-                ' ── Link műveletek ────────────────────────────────────────────
+                ' ── Link actions ────────────────────────────────────────────
                 Case "external"
                     ' box-arrow-up-right
                     Return $"<path d=""M14,4.5 L19.5,4.5 L19.5,10"" fill=""none"" stroke=""{c}"" stroke-width=""2"" stroke-linecap=""round"" stroke-linejoin=""round""/>" &
@@ -183,7 +183,7 @@ Namespace Services
                            $"<polyline points=""8.5,11.5 12,8 15.5,11.5"" fill=""none"" stroke=""{c}"" stroke-width=""2"" stroke-linecap=""round"" stroke-linejoin=""round""/>" &
                            $"<line x1=""12"" y1=""8.5"" x2=""12"" y2=""16.2"" stroke=""{c}"" stroke-width=""2"" stroke-linecap=""round""/>"
 
-                ' ── Legend, státusz ──────────────────────────────────────────
+                ' ── Legend, status ──────────────────────────────────────────
                 Case "info"
                     Return $"<circle cx=""12"" cy=""12"" r=""9"" fill=""none"" stroke=""{c}"" stroke-width=""1.9""/>" &
                            $"<line x1=""12"" y1=""11"" x2=""12"" y2=""16.2"" stroke=""{c}"" stroke-width=""2.1"" stroke-linecap=""round""/>" &
@@ -198,7 +198,7 @@ Namespace Services
                            $"<line x1=""9.5"" y1=""9.5"" x2=""9.5"" y2=""19.5"" stroke=""{c}"" stroke-width=""1.6""/>"
 
                 Case "tree"
-                    ' diagram-3 (hierarchikus struktúra rajza)
+                    ' diagram-3 (a hierarchy drawing)
                     Return $"<rect x=""3.5"" y=""4"" width=""5.5"" height=""4"" rx=""1"" fill=""none"" stroke=""{c}"" stroke-width=""1.8""/>" &
                            $"<rect x=""12.5"" y=""10"" width=""8"" height=""4"" rx=""1"" fill=""none"" stroke=""{c}"" stroke-width=""1.8""/>" &
                            $"<rect x=""12.5"" y=""16.5"" width=""8"" height=""4"" rx=""1"" fill=""none"" stroke=""{c}"" stroke-width=""1.8""/>" &
@@ -218,15 +218,15 @@ Namespace Services
                            $"<line x1=""8.5"" y1=""15.5"" x2=""16"" y2=""15.5"" stroke=""{c}"" stroke-width=""1.8"" stroke-linecap=""round""/>"
 
                 Case "markdown"
-                    ' markdown – M betű + lefelé nyíl keretben
+                    ' markdown – letter M and a down arrow in a frame
                     Return $"<rect x=""3"" y=""5"" width=""18"" height=""14"" rx=""2"" fill=""none"" stroke=""{c}"" stroke-width=""1.9""/>" &
                            $"<polyline points=""6.2,15 6.2,9.2 9,12.6 11.8,9.2 11.8,15"" fill=""none"" stroke=""{c}"" stroke-width=""1.8"" stroke-linecap=""round"" stroke-linejoin=""round""/>" &
                            $"<line x1=""16.5"" y1=""9"" x2=""16.5"" y2=""14.8"" stroke=""{c}"" stroke-width=""1.8"" stroke-linecap=""round""/>" &
                            $"<polyline points=""14.3,12.8 16.5,15.2 18.7,12.8"" fill=""none"" stroke=""{c}"" stroke-width=""1.8"" stroke-linecap=""round"" stroke-linejoin=""round""/>"
 
-                ' ── Kategória toolbar ─────────────────────────────────────────
+                ' ── Category toolbar ─────────────────────────────────────────
                 Case "exclude"
-                    ' tiltó kör
+                    ' prohibition circle
                     Return $"<circle cx=""12"" cy=""12"" r=""8.8"" fill=""none"" stroke=""{c}"" stroke-width=""1.9""/>" &
                            $"<line x1=""7.8"" y1=""12"" x2=""16.2"" y2=""12"" stroke=""{c}"" stroke-width=""2.1"" stroke-linecap=""round""/>"
 
@@ -244,9 +244,9 @@ Namespace Services
                     Return $"<rect x=""4"" y=""4"" width=""16"" height=""16"" rx=""2"" fill=""none"" stroke=""{c}"" stroke-width=""1.8"" stroke-dasharray=""3,2""/>" &
                            $"<rect x=""8"" y=""8"" width=""8"" height=""8"" rx=""1"" fill=""{c}""/>"
 
-                ' ── Beállítások ─────────────────────────────────────────────
+                ' ── Settings ─────────────────────────────────────────────
                 Case "settings"
-                    ' fogaskerék
+                    ' gear
                     Return $"<circle cx=""12"" cy=""12"" r=""3.2"" fill=""none"" stroke=""{c}"" stroke-width=""1.9""/>" &
                            $"<path d=""M19.4,15 A1.65,1.65 0 0,0 19.73,16.82 L19.79,16.88 A2,2 0 1,1 16.96,19.71 L16.9,19.65 A1.65,1.65 0 0,0 15.08,19.32 A1.65,1.65 0 0,0 14.08,20.83 L14.08,21 A2,2 0 1,1 10.08,21 L10.08,20.91 A1.65,1.65 0 0,0 9,19.4 A1.65,1.65 0 0,0 7.18,19.73 L7.12,19.79 A2,2 0 1,1 4.29,16.96 L4.35,16.9 A1.65,1.65 0 0,0 4.68,15.08 A1.65,1.65 0 0,0 3.17,14.08 L3,14.08 A2,2 0 1,1 3,10.08 L3.09,10.08 A1.65,1.65 0 0,0 4.6,9 A1.65,1.65 0 0,0 4.27,7.18 L4.21,7.12 A2,2 0 1,1 7.04,4.29 L7.1,4.35 A1.65,1.65 0 0,0 8.92,4.68 L9,4.68 A1.65,1.65 0 0,0 10,3.17 L10,3 A2,2 0 1,1 14,3 L14,3.09 A1.65,1.65 0 0,0 15,4.6 A1.65,1.65 0 0,0 16.82,4.27 L16.88,4.21 A2,2 0 1,1 19.71,7.04 L19.65,7.1 A1.65,1.65 0 0,0 19.32,8.92 L19.32,9 A1.65,1.65 0 0,0 20.83,10 L21,10 A2,2 0 1,1 21,14 L20.91,14 A1.65,1.65 0 0,0 19.4,15 Z"" fill=""none"" stroke=""{c}"" stroke-width=""1.75"" stroke-linejoin=""round""/>"
 
@@ -258,7 +258,7 @@ Namespace Services
                            $"<line x1=""8"" y1=""16.5"" x2=""13"" y2=""16.5"" stroke=""{c}"" stroke-width=""1.8"" stroke-linecap=""round""/>"
 
                 Case "exit"
-                    ' box-arrow (kilépés nyíllal)
+                    ' box-arrow (exit with an arrow)
                     Return $"<path d=""M10,4.5 L6,4.5 C4.9,4.5 4,5.4 4,6.5 L4,17.5 C4,18.6 4.9,19.5 6,19.5 L10,19.5"" fill=""none"" stroke=""{c}"" stroke-width=""1.9"" stroke-linecap=""round""/>" &
                            $"<line x1=""9.5"" y1=""12"" x2=""19.5"" y2=""12"" stroke=""{c}"" stroke-width=""2"" stroke-linecap=""round""/>" &
                            $"<polyline points=""15.5,8 19.5,12 15.5,16"" fill=""none"" stroke=""{c}"" stroke-width=""2"" stroke-linecap=""round"" stroke-linejoin=""round""/>"
