@@ -24,8 +24,7 @@ Namespace Services
         Public Shared Sub SaveComparisonCsv(filePath As String, results As IReadOnlyList(Of SerpPageResult))
             ' This uses the same builder as the TSV clipboard text, so both outputs keep the same
             ' column order. Only the delimiter and the escaping rules differ.
-            Dim dataText As String = BuildComparisonDelimited(results, ","c)
-            WriteAllTextSafely(filePath, dataText)
+            WriteAllTextSafely(filePath, BuildComparisonDelimited(results, ","c))
         End Sub
 
         ''' <summary>比較テーブル全体をTSV文字列で構築する（タブ区切り・見出し付き、クリップボード用）。</summary>
@@ -132,8 +131,7 @@ Namespace Services
 
         ''' <summary>単語出現頻度データをCSVファイルに保存する（カンマ区切り）。</summary>
         Public Shared Sub SaveWordFrequencyCsv(filePath As String, items As IReadOnlyList(Of WordFrequencyItem))
-            Dim dataText As String = BuildWordFrequencyDelimited(items, ","c)
-            WriteAllTextSafely(filePath, dataText)
+            WriteAllTextSafely(filePath, BuildWordFrequencyDelimited(items, ","c))
         End Sub
 
         ''' <summary>単語出現頻度テーブル全体をTSV文字列で構築する（タブ区切り・見出し付き）。</summary>

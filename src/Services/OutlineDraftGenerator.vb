@@ -260,7 +260,7 @@ Namespace Services
                 ' 0.4. Two shared tokens also pass on their own, even when the score is below
                 ' 0.34.
                 Dim union = tokens.Count + cluster.Tokens.Count - common
-                Dim jaccard As Double = CDbl(common) / CDbl(Math.Max(1, union))
+                Dim jaccard As Double = common / Math.Max(1, union)
                 If jaccard >= 0.34 OrElse common >= 2 Then
                     If jaccard > bestScore Then
                         bestScore = jaccard
@@ -273,15 +273,15 @@ Namespace Services
         End Function
 
         Private Shared Function ExtractHeadingTokens(text As String) As HashSet(Of String)
-            Dim [set] As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
-            If String.IsNullOrWhiteSpace(text) Then Return [set]
+            Dim tokens As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
+            If String.IsNullOrWhiteSpace(text) Then Return tokens
 
             ' NFKC turns full-width letters and digits and half-width katakana into the forms the
             ' regex ranges expect.
             For Each m As Match In TokenExtractRegex.Matches(text.Normalize(NormalizationForm.FormKC))
-                [set].Add(m.Value.ToLowerInvariant())
+                tokens.Add(m.Value.ToLowerInvariant())
             Next
-            Return [set]
+            Return tokens
         End Function
 
     End Class

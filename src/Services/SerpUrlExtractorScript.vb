@@ -228,8 +228,8 @@ Namespace Services
             Dim dedupKeys As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
             ' CRLF is replaced first so it does not become two breaks. A lone CR is then treated
             ' as a line break too.
-            Dim lines As String() = rawText.Replace(ChrW(13) & ChrW(10), ChrW(10)).Replace(ChrW(13), ChrW(10)) _
-                .Split(New Char() {ChrW(10)}, StringSplitOptions.RemoveEmptyEntries)
+            Dim lines As String() = rawText.Replace(ControlChars.CrLf, ControlChars.Lf).Replace(ControlChars.Cr, ControlChars.Lf) _
+                .Split(New Char() {ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
 
             Dim rankCounter As Integer = 1
             For Each rawLine As String In lines

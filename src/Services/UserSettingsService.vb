@@ -196,7 +196,7 @@ Public NotInheritable Class UserSettingsService
         ' 32767.
         If fromDpi <= 0 OrElse toDpi <= 0 OrElse fromDpi = toDpi Then Return value
         Dim scaled As Double = Math.Round(CDbl(value) * CDbl(toDpi) / fromDpi)
-        Return CInt(Math.Max(0.0, Math.Min(32767.0, scaled)))
+        Return CInt(Math.Max(0.0, Math.Min(CDbl(Short.MaxValue), scaled)))
     End Function
 
     Private Shared Function FindIntersectingScreen(candidate As Rectangle) As Screen
