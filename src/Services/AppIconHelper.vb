@@ -29,7 +29,7 @@ Namespace Services
 
 		Private Shared Function LoadAppIconCore() As Icon
 			' 1) Prefer an embedded icon resource so the exact same file used for the EXE also drives
-			'    DevExpress UI surfaces (form icon, ribbon, splash screen, etc.).
+			'    the DevExpress form icons.
 			Try
 				Dim asm As Assembly = Assembly.GetExecutingAssembly()
 

@@ -114,7 +114,7 @@ Namespace Services
         ''' </summary>
         ''' <remarks>
         ''' resolveOneは各内部遷移URLに対し遷移結果を判定して <see cref="RedirectResolveResult"/> を返す責務を持つ。
-        ''' 最大 maxCount 件まで解決を試み、成功時はURLをキャッシュする。
+        ''' 採用した件数が maxCount 件に達するまで解決を試み、成功時はURLをキャッシュする。
         ''' CAPTCHA・レート制限を検知した場合は即座に中断し、それまでの結果を返す。
         ''' </remarks>
         Public Shared Async Function ResolveItemsAsync(
