@@ -20,55 +20,54 @@ Partial Public Class MainForm
     Inherits XtraForm
 
     Private Sub bbiCtxCompOpenUrl_ItemClick(sender As Object, e As ItemClickEventArgs) Handles bbiCtxCompOpenUrl.ItemClick
-        Dim detail = TryCast(viewComparison.GetFocusedRow(), SerpPageResult)
-        If detail Is Nothing OrElse String.IsNullOrWhiteSpace(detail.Url) Then
+        Dim page = TryCast(viewComparison.GetFocusedRow(), SerpPageResult)
+        If page Is Nothing OrElse String.IsNullOrWhiteSpace(page.Url) Then
             Return
         End If
 
-        OpenUrlInDefaultBrowser(detail.Url)
+        OpenUrlInDefaultBrowser(page.Url)
     End Sub
 
     Private Sub bbiCtxCompCopyUrl_ItemClick(sender As Object, e As ItemClickEventArgs) Handles bbiCtxCompCopyUrl.ItemClick
-        Dim detail = TryCast(viewComparison.GetFocusedRow(), SerpPageResult)
-        If detail Is Nothing OrElse String.IsNullOrWhiteSpace(detail.Url) Then
+        Dim page = TryCast(viewComparison.GetFocusedRow(), SerpPageResult)
+        If page Is Nothing OrElse String.IsNullOrWhiteSpace(page.Url) Then
             Return
         End If
 
-        CopyToClipboardWithFeedback(detail.Url, "選択サイトのURLをコピーしました。")
+        CopyToClipboardWithFeedback(page.Url, "選択サイトのURLをコピーしました。")
     End Sub
 
     Private Sub bbiCtxCompCopyTitle_ItemClick(sender As Object, e As ItemClickEventArgs) Handles bbiCtxCompCopyTitle.ItemClick
-        Dim detail = TryCast(viewComparison.GetFocusedRow(), SerpPageResult)
-        If detail Is Nothing Then
+        Dim page = TryCast(viewComparison.GetFocusedRow(), SerpPageResult)
+        If page Is Nothing Then
             Return
         End If
 
-        CopyToClipboardWithFeedback(detail.DisplayTitle, "選択サイトのタイトルをコピーしました。")
+        CopyToClipboardWithFeedback(page.DisplayTitle, "選択サイトのタイトルをコピーしました。")
     End Sub
 
     Private Sub bbiCtxCompCopySiteHeadingsMd_ItemClick(sender As Object, e As ItemClickEventArgs) Handles bbiCtxCompCopySiteHeadingsMd.ItemClick
-        Dim detail = TryCast(viewComparison.GetFocusedRow(), SerpPageResult)
-        If detail Is Nothing Then
+        Dim page = TryCast(viewComparison.GetFocusedRow(), SerpPageResult)
+        If page Is Nothing Then
             Return
         End If
 
-        Dim markdown = ExportService.BuildSingleSiteHeadingsMarkdown(detail)
         CopyToClipboardWithFeedback(
-            markdown,
-            $"「{detail.DisplayTitle}」の見出し構成をMarkdown形式でコピーしました。")
+            ExportService.BuildSingleSiteHeadingsMarkdown(page),
+            $"「{page.DisplayTitle}」の見出し構成をMarkdown形式でコピーしました。")
     End Sub
 
     Private Sub bbiCtxCompExcludeSite_ItemClick(sender As Object, e As ItemClickEventArgs) Handles bbiCtxCompExcludeSite.ItemClick
-        Dim detail = TryCast(viewComparison.GetFocusedRow(), SerpPageResult)
-        If detail Is Nothing OrElse String.IsNullOrWhiteSpace(detail.Url) Then
+        Dim page = TryCast(viewComparison.GetFocusedRow(), SerpPageResult)
+        If page Is Nothing OrElse String.IsNullOrWhiteSpace(page.Url) Then
             Return
         End If
 
         ' Exclusion is keyed by URL. The rebind recomputes the statistics, frequent words and
         ' outline from the remaining sites.
-        _excludedSiteUrls.Add(detail.Url)
+        _excludedSiteUrls.Add(page.Url)
         ApplyActiveResultFiltersAndBind()
-        SetFooterStatus($"「{detail.DisplayTitle}」を解析結果から除外し、統計・頻出語・構成案を再集計しました。")
+        SetFooterStatus($"「{page.DisplayTitle}」を解析結果から除外し、統計・頻出語・構成案を再集計しました。")
     End Sub
 
     Private Sub bbiCtxCompRestoreExcludedSites_ItemClick(sender As Object, e As ItemClickEventArgs) Handles bbiCtxCompRestoreExcludedSites.ItemClick
@@ -261,8 +260,7 @@ Partial Public Class MainForm
         End If
 
         ' Take copies fewer than 20 words when the list is shorter.
-        Dim joined = String.Join(", ", _currentWordFreqs.Take(20).Select(Function(w) w.Word))
-        CopyToClipboardWithFeedback(joined, "上位20語の共起語候補をカンマ区切りでコピーしました。")
+        CopyToClipboardWithFeedback(String.Join(", ", _currentWordFreqs.Take(20).Select(Function(w) w.Word)), "上位20語の共起語候補をカンマ区切りでコピーしました。")
     End Sub
 
     Private Sub bbiCtxWordSearchInTree_ItemClick(sender As Object, e As ItemClickEventArgs) Handles bbiCtxWordSearchInTree.ItemClick
@@ -522,8 +520,7 @@ Partial Public Class MainForm
             Return
         End If
 
-        Dim url = SerpUrlExtractorScript.BuildGoogleSearchUrl(keyword)
-        _webView.CoreWebView2.Navigate(url)
+        _webView.CoreWebView2.Navigate(SerpUrlExtractorScript.BuildGoogleSearchUrl(keyword))
 
         SetFooterStatus($"Google検索を開きました：「{keyword}」")
     End Sub
@@ -701,8 +698,7 @@ Partial Public Class MainForm
 
     Private Sub SetStatusProgress(percent As Integer)
         ' Keeps the value within 0–100. For example, 120 becomes 100 and -5 becomes 0.
-        Dim clamped = Math.Max(0, Math.Min(100, percent))
-        beiStatusProgress.EditValue = clamped
+        beiStatusProgress.EditValue = Math.Max(0, Math.Min(100, percent))
     End Sub
 
 End Class

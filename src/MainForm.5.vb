@@ -45,8 +45,7 @@ Partial Public Class MainForm
         gridComparison.DataSource = New BindingList(Of SerpPageResult)(_currentResults)
         viewComparison.RefreshData()
 
-        Dim treeNodes = SummaryStatsService.BuildHeadingTreeNodes(_currentResults)
-        treeHeadings.DataSource = treeNodes
+        treeHeadings.DataSource = SummaryStatsService.BuildHeadingTreeNodes(_currentResults)
         treeHeadings.RefreshDataSource()
         treeHeadings.ExpandToLevel(1)
 
@@ -99,8 +98,7 @@ Partial Public Class MainForm
         ' Index 0 means Markdown; any other index means plain text. SaveOutlineDraft uses the same
         ' rule.
         Dim isMarkdown As Boolean = (SelectedOutlineFormatIndex = 0)
-        Dim outline = OutlineDraftGenerator.Generate(_currentKeyword, _currentResults, _currentStats, _currentWordFreqs, isMarkdown)
-        txtOutlineDraft.Text = outline
+        txtOutlineDraft.Text = OutlineDraftGenerator.Generate(_currentKeyword, _currentResults, _currentStats, _currentWordFreqs, isMarkdown)
         UpdateCommandAvailability()
     End Sub
 
@@ -111,7 +109,7 @@ Partial Public Class MainForm
         Dim rowData = TryCast(viewComparison.GetRow(e.RowHandle), SerpPageResult)
         If rowData Is Nothing Then Return
 
-        ' 失敗・スキップ時は行全体を警告色にする
+        ' 失敗・スキップ時は行全体をエラー色または警告色にする
         If Not rowData.IsSuccess Then
             ' These are ordinal comparisons against the exact status texts. Any other failure text
             ' gets the error colours.
@@ -131,11 +129,11 @@ Partial Public Class MainForm
         Dim fieldName = e.Column.FieldName
 
         If fieldName = "StatusText" Then
-            ' ステータスのテキスト色のみ変更
+            ' ステータス列は文字色と背景色を変更
             e.Appearance.ForeColor = ColorStatusOkText
             e.Appearance.BackColor = ColorStatusOkBg
         ElseIf fieldName = "BodyCharCount" Then
-            ' 本文文字数は視認性を高めるため太字＆インディゴ
+            ' 本文文字数は視認性を高めるため太字＆メインカラー
             e.Appearance.Font = _gridBoldFont
             e.Appearance.ForeColor = ColorPrimaryMain
         End If
@@ -208,8 +206,7 @@ Partial Public Class MainForm
 
     Private Sub CopyComparisonTsv()
         If Not EnsureHasResults() Then Return
-        Dim tsv = ExportService.BuildComparisonTsv(_currentResults)
-        CopyToClipboardWithFeedback(tsv, "一覧比較データをクリップボードへコピーしました（Excelへそのまま貼付できます）。")
+        CopyToClipboardWithFeedback(ExportService.BuildComparisonTsv(_currentResults), "一覧比較データをクリップボードへコピーしました（Excelへそのまま貼付できます）。")
     End Sub
 
     Private Sub ExportHeadingsCsv()
@@ -221,8 +218,7 @@ Partial Public Class MainForm
 
     Private Sub CopyHeadingsMarkdown()
         If Not EnsureHasResults() Then Return
-        Dim md = ExportService.BuildHeadingsMarkdown(_currentResults)
-        CopyToClipboardWithFeedback(md, "見出し構成（Markdown形式）をクリップボードへコピーしました。")
+        CopyToClipboardWithFeedback(ExportService.BuildHeadingsMarkdown(_currentResults), "見出し構成（Markdown形式）をクリップボードへコピーしました。")
     End Sub
 
     Private Sub ExportWordsCsv()
@@ -242,8 +238,7 @@ Partial Public Class MainForm
             XtraMessageBox.Show(Me, "コピーできる頻出語データがまだありません。", "データなし", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Return
         End If
-        Dim tsv = ExportService.BuildWordFrequencyTsv(_currentWordFreqs)
-        CopyToClipboardWithFeedback(tsv, "頻出語ランキングをクリップボードへコピーしました。")
+        CopyToClipboardWithFeedback(ExportService.BuildWordFrequencyTsv(_currentWordFreqs), "頻出語ランキングをクリップボードへコピーしました。")
     End Sub
 
     Private Sub SaveOutlineDraft()
