@@ -187,7 +187,7 @@ Partial Public Class MainForm
             Dim rawCount As Integer = extraction.Items.Count
             Dim redirectCount As Integer = extraction.Items.Where(Function(x) x.IsGoogleRedirect).Count()
             ' Resolve the result links to their final destinations so the URLs shown are never
-            ' Google's redirect links. Cancellation is supported via the shared extraction job.
+            ' Google's redirect links. Cancellation goes through _extractionCts, as for the extraction.
             Dim resolveOutcome As SerpResolveOutcome = Await ResolveSerpLinksAsync(extraction.Items, maxCount, redirectCount)
             extraction.Items = resolveOutcome.Items
             If extraction.Items.Count = 0 Then
@@ -270,14 +270,9 @@ Partial Public Class MainForm
             Return Await SerpRedirectResolver.ResolveItemsAsync(items, maxCount, Nothing, Nothing, CancellationToken.None)
         End If
 
-        ' Only links that need a request count. With 10 selected, 8 extracted and 6 redirects, the
-        ' estimate covers 6.
-        Dim estimatedSeconds As Integer =
-            SerpLinkResolver.EstimateSeconds(Math.Min(Math.Min(maxCount, items.Count), redirectCount))
-
         ' This defaults to the cancel message so the Finally block reports a cancellation or
         ' failure; it is replaced only after resolving succeeds.
-        Dim analysisComplete As String =
+        Dim finalStatusMessage As String =
             "検索結果のリンク先URLの確認を中止しました。"
 
         _extractionCts = New CancellationTokenSource()
@@ -285,8 +280,7 @@ Partial Public Class MainForm
         Try
             Dim resolver As New SerpLinkResolver() With {
                 .WaitNotifier = Sub(seconds)
-                                    Dim waitMessage As String = $"Googleの指定により、約 {seconds} 秒待ってから続けます..."
-                                    SetFooterStatus(waitMessage)
+                                    SetFooterStatus($"Googleの指定により、約 {seconds} 秒待ってから続けます...")
                                 End Sub
             }
 
@@ -302,7 +296,7 @@ Partial Public Class MainForm
                                                  $"検索結果のリンク先URLを確認しています...（{done}/{total} 件完了）")),
                     _extractionCts.Token)
 
-            analysisComplete = $"検索結果のリンク先URLを確認しました（{outcome.Items.Count} 件）。"
+            finalStatusMessage = $"検索結果のリンク先URLを確認しました（{outcome.Items.Count} 件）。"
             Return outcome
         Finally
             ' The field is cleared before disposal so a cancel request arriving later finds
@@ -312,7 +306,7 @@ Partial Public Class MainForm
             If cts IsNot Nothing Then cts.Dispose()
             ' This runs in Finally so the form always leaves the busy state, even on cancellation
             ' or error.
-            SetAnalyzingState(False, analysisComplete)
+            SetAnalyzingState(False, finalStatusMessage)
         End Try
     End Function
 

@@ -8,7 +8,7 @@ Namespace Services
     ''' </summary>
     Public Class SerpLinkResolver
 
-        ''' <summary>連続するリクエストの開始間隔（ミリ秒）。<see cref="EstimateSeconds"/> の見積もりもこの間隔による。</summary>
+        ''' <summary>連続するリクエストの開始間隔（ミリ秒）。</summary>
         Private Const RequestSpacingMs As Integer = 800
 
         ''' <summary>1リクエストあたりのタイムアウト（秒）。</summary>
@@ -30,13 +30,6 @@ Namespace Services
 
         ''' <summary>Googleから待機を指定されたとき、待機する秒数を受け取って呼び出される。</summary>
         Public Property WaitNotifier As Action(Of Integer)
-
-        ''' <summary>
-        ''' count 件のリンクを解決するのに要するおおよその秒数。1件につき1リクエストとし、リクエスト間隔から見積もる。
-        ''' </summary>
-        Public Shared Function EstimateSeconds(count As Integer) As Integer
-            Return CInt(Math.Ceiling(Math.Max(0, count) * RequestSpacingMs / 1000.0))
-        End Function
 
         ''' <summary>
         ''' 内部遷移リンクを要求し、Google内の転送をたどって最初のGoogle外のURLを返す。

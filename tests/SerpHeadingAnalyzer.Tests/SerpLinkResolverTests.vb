@@ -38,9 +38,9 @@ Public Class SerpLinkResolverTests
 
             Assert.Equal(outside, outcome.Items.Single().Url)
             Assert.Equal(3, arrivals.Count)
-            ' Consecutive requests keep the pace EstimateSeconds assumes (one request per link). The
-            ' last gap is taken, as the first request's arrival is delayed by connection setup.
-            Assert.InRange(arrivals(2) - arrivals(1), SerpLinkResolver.EstimateSeconds(10) * 90L, 5000L)
+            ' Consecutive requests keep the resolver's pace of one request every 0.8 s. The last gap
+            ' is taken, as the first request's arrival is delayed by connection setup.
+            Assert.InRange(arrivals(2) - arrivals(1), 720L, 5000L)
         End Using
     End Function
 
