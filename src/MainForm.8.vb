@@ -7,7 +7,7 @@ Imports SerpHeadingAnalyzer.Services
 Partial Public Class MainForm
     Inherits XtraForm
 
-    ' SERP の生 URL を抽出しプレビュー表示するだけの軽量処理。
+    ' SERP から抽出した URL をプレビュー表示するだけで、解析は行わない。
     ' タブに依存しない（Google 検索タブからも手入力タブからも保険として呼び出し可能）。
     Private Async Function PreviewExtractedUrlsAsync() As Task
         Dim response = Await ExtractSerpUrlsFromBrowserAsync()
@@ -130,8 +130,8 @@ Partial Public Class MainForm
         End If
 
         Dim excludedCount As Integer = 0
-        Dim allTargets = FilterTargetsByExcludedDomains(targets, excludedCount)
-        If allTargets.Count = 0 Then
+        Dim filteredTargets = FilterTargetsByExcludedDomains(targets, excludedCount)
+        If filteredTargets.Count = 0 Then
             XtraMessageBox.Show(Me,
                                 "入力されたすべてのURLが詳細設定の「除外ドメイン」に一致したため、解析対象が0件になりました。" & vbCrLf &
                                 "右上の「詳細設定」から除外ドメイン設定をご確認ください。",
@@ -140,8 +140,7 @@ Partial Public Class MainForm
             Return
         End If
 
-        Dim keyword As String = txtKeyword.Text.Trim()
-        Await RunBatchAnalysisAsync(allTargets, keyword)
+        Await RunBatchAnalysisAsync(filteredTargets, txtKeyword.Text.Trim())
     End Function
 
     Private Async Function RunBatchAnalysisAsync(targets As List(Of ExtractedSerpUrl),
