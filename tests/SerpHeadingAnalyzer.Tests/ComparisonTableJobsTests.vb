@@ -1,4 +1,4 @@
-''' <summary>Job 7: the comparison table after a pasted-list run over the test site (a 404 page failing).</summary>
+''' <summary>The comparison table after a pasted-list run over the test site (a 404 page failing).</summary>
 Public Class ComparisonTableJobsTests
     <Fact>
     Public Sub ComparisonTable_RowColours_SiteDetail_OpenAndCopy()

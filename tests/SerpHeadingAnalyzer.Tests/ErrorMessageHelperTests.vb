@@ -1,7 +1,7 @@
 Public Class ErrorMessageHelperTests
     Private Shared Function Classify(ex As Exception) As String
-        Dim i = ErrorMessageHelper.ClassifyNetworkException(ex)
-        Return i.StatusText & "|" & i.IsLikelyOffline
+        Dim info = ErrorMessageHelper.ClassifyNetworkException(ex)
+        Return info.StatusText & "|" & info.IsLikelyOffline
     End Function
 
     <Fact>

@@ -5,7 +5,7 @@ Imports Microsoft.Web.WebView2.Core
 Imports Microsoft.Web.WebView2.WinForms
 
 ''' <summary>
-''' Jobs 2-4, the Google tab, run against the search stand-in (stubs/SearchStandIn, started on free ports),
+''' The Google tab, run against the search stand-in (stubs/SearchStandIn, started on free ports),
 ''' with the browser sent to it by WEBVIEW2_ADDITIONAL_BROWSER_ARGUMENTS as a user starts the program.
 ''' </summary>
 Public Class GoogleTabJobsTests
@@ -18,19 +18,12 @@ Public Class GoogleTabJobsTests
         Public HttpsPort, HttpPort As Integer
 
         Public Shared Async Function StartAsync() As Task(Of StandIn)
-            Dim s As New StandIn With {.HttpsPort = FreePort(), .HttpPort = FreePort()}
+            Dim s As New StandIn With {.HttpsPort = LocalHttpServer.FreePort(), .HttpPort = LocalHttpServer.FreePort()}
             s.Process = Process.Start(New ProcessStartInfo("mono",
                 $"""{Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SearchStandIn.exe")}"" {s.HttpsPort} {s.HttpPort}") With {
                 .UseShellExecute = False, .RedirectStandardOutput = True})
             Assert.StartsWith("ready", Await Task.Run(Function() s.Process.StandardOutput.ReadLine()))
             Return s
-        End Function
-
-        Private Shared Function FreePort() As Integer
-            Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-            l.Start()
-            FreePort = CType(l.LocalEndpoint, Net.IPEndPoint).Port
-            l.Stop()
         End Function
 
         ''' <summary>Opens the main window with its browser mapping www.google.co.jp to this stand-in.</summary>

@@ -1,6 +1,6 @@
 Imports DevExpress.XtraTreeList.Nodes
 
-''' <summary>Job 8: the heading tree after a pasted-list run over the test site (a 404 page failing).</summary>
+''' <summary>The heading tree after a pasted-list run over the test site (a 404 page failing).</summary>
 Public Class HeadingTreeJobsTests
     <Fact>
     Public Sub HeadingTree_ExpandCollapse_ContextMenu_CopyAllAndSaveCsv()

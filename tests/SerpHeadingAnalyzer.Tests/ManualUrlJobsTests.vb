@@ -1,7 +1,7 @@
 Imports DevExpress.XtraBars
 Imports DevExpress.XtraEditors
 
-''' <summary>Jobs 5 and 6: editing the pasted URL list, and analysing it (progress, failures, excluded domains, cancel).</summary>
+''' <summary>Editing the pasted URL list, and analysing it (progress, failures, excluded domains, cancel).</summary>
 Public Class ManualUrlJobsTests
     <Fact>
     Public Sub PastedList_PasteCleanClear_AndItsContextMenu()
@@ -80,7 +80,7 @@ Public Class ManualUrlJobsTests
     <Fact>
     Public Sub Cancel_StopsASlowRun_KeepsTheEarlierResults_AndNoLateProgressOverwritesTheFooter()
         UiThread.RunTask(Async Function()
-                             ' A large page (slow to parse) and four pages that never answer, one more than the four fetched at once.
+                             ' A large page (slow to parse) and four pages that answer only after 20 s, one more than the four fetched at once.
                              Dim bigSent As New TaskCompletionSource(Of Boolean)()
                              Dim big = "<title>長いページ</title>" & String.Concat(Enumerable.Repeat("<h2>豆</h2><p>お湯の<b>温度</b>。</p>", 40000))
                              Using site = TestSite.Start(), slow = New LocalHttpServer(Async Function(c)

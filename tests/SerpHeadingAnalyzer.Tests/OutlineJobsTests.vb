@@ -1,6 +1,6 @@
 Imports DevExpress.XtraEditors
 
-''' <summary>Job 10: the outline draft of a pasted-list run, from its tab bar, the menus, the tool bar and its context menu.</summary>
+''' <summary>The outline draft of a pasted-list run, from its tab bar, the menus, the tool bar and its context menu.</summary>
 Public Class OutlineJobsTests
     <Fact>
     Public Sub Outline_FormatSwitch_Regenerate_SavedAsMdAndTxt_Copied()

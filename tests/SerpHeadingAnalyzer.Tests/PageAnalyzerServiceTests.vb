@@ -102,10 +102,10 @@ Public Class PageAnalyzerServiceTests
         Dim clock = Stopwatch.StartNew()
         Using server As New LocalHttpServer(
             Async Function(c)
-                Dim now = Interlocked.Increment(inFlight)
+                Dim running = Interlocked.Increment(inFlight)
                 SyncLock starts
                     starts.Add(clock.ElapsedMilliseconds)
-                    maxInFlight = Math.Max(maxInFlight, now)
+                    maxInFlight = Math.Max(maxInFlight, running)
                 End SyncLock
                 ' The first page answers last, so completion order differs from target order.
                 Await Task.Delay(If(c.Request.Url.AbsolutePath = "/p0", 400, 100))

@@ -1,4 +1,4 @@
-''' <summary>Job 1: the program starts, and closing it saves the window's state for the next start.</summary>
+''' <summary>The program starts, and closing it saves the window's state for the next start.</summary>
 Public Class ProgramStartTests
     <Fact>
     Public Sub MainWindow_StartsWithItsBrowser_AndClosingSavesItsState()

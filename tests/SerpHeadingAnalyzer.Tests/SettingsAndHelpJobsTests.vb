@@ -3,7 +3,7 @@ Imports DevExpress.XtraBars
 Imports DevExpress.XtraEditors
 Imports DevExpress.XtraGrid.Views.Grid
 
-''' <summary>Jobs 8 and 9: the settings dialog from the main window; the about dialog and the help links.</summary>
+''' <summary>The settings dialog from the main window; the about dialog and the help links.</summary>
 Public Class SettingsAndHelpJobsTests
     Private Const Members As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic
 

@@ -2,7 +2,7 @@ Imports System.Text.RegularExpressions
 Imports DevExpress.XtraBars
 Imports DevExpress.XtraEditors
 
-''' <summary>Job 11: the summary bar and the status badge after a run.</summary>
+''' <summary>The summary bar and the status badge after a run.</summary>
 Public Class SummaryBarTests
     <Fact>
     Public Sub SummaryBarAndBadge_ShowDashesBeforeARun_ThenCountAverageMedianAndRange()

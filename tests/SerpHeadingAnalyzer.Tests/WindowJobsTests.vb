@@ -2,7 +2,7 @@ Imports DevExpress.XtraBars
 Imports DevExpress.XtraEditors
 Imports DevExpress.XtraTab
 
-''' <summary>Job 10: the view menu switches the result tabs; ファイル > 終了 saves the settings and the next start restores them.</summary>
+''' <summary>The view menu switches the result tabs; ファイル > 終了 saves the settings and the next start restores them.</summary>
 Public Class WindowJobsTests
     ''' <summary>The editor a bar edit item shows in the tab bar it stands in.</summary>
     Private Shared Function BarEditor(Of T)(app As AppWindow, name As String) As T

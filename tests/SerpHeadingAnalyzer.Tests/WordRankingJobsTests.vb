@@ -1,7 +1,7 @@
 Imports DevExpress.XtraEditors
 Imports DevExpress.XtraTreeList.Nodes
 
-''' <summary>Job 9: the word ranking of a pasted-list run, from its tab bar, its context menu and the menus.</summary>
+''' <summary>The word ranking of a pasted-list run, from its tab bar, its context menu and the menus.</summary>
 Public Class WordRankingJobsTests
     <Fact>
     Public Sub Ranking_KeywordBox_ContextMenu_SearchInTree_ExcludeAndReset()
