@@ -66,7 +66,7 @@ Namespace DevExpress.Utils
             End Set
         End Property
 
-        ''' <summary>Rounded corners and the beak are drawn by the platform's tool tip as it can.</summary>
+        ''' <summary>Kept for the designer to set; the tip is drawn as a plain rectangle, without rounded corners or a beak.</summary>
         Public Property Rounded As Boolean
         Public Property ShowBeak As Boolean
         Public Property ToolTipType As ToolTipType

@@ -61,8 +61,8 @@ Namespace DevExpress.XtraEditors
                     Box.CheckAlign = ContentAlignment.MiddleLeft : Box.TextAlign = ContentAlignment.MiddleLeft
             End Select
             If Properties.AutoWidth Then
-                Dim caption = TextRenderer.MeasureText(Box.Text, Box.Font, New Size(Integer.MaxValue, Integer.MaxValue), TextFormatFlags.NoPrefix Or TextFormatFlags.SingleLine)
-                Size = New Size(caption.Width + 24, Math.Max(Height, caption.Height + 4))
+                Dim captionSize = TextRenderer.MeasureText(Box.Text, Box.Font, New Size(Integer.MaxValue, Integer.MaxValue), TextFormatFlags.NoPrefix Or TextFormatFlags.SingleLine)
+                Size = New Size(captionSize.Width + 24, Math.Max(Height, captionSize.Height + 4))
             End If
         End Sub
     End Class

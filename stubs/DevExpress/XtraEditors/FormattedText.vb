@@ -97,8 +97,7 @@ Namespace DevExpress.XtraEditors
             Dim lines As New List(Of List(Of Piece))()
             Dim line As New List(Of Piece)()
             lines.Add(line)
-            Dim fmt = StringFormat.GenericTypographic
-            fmt = CType(fmt.Clone(), StringFormat)
+            Dim fmt = CType(StringFormat.GenericTypographic.Clone(), StringFormat)
             fmt.FormatFlags = fmt.FormatFlags Or StringFormatFlags.MeasureTrailingSpaces
             Dim x As Single = 0
             Dim limit = If(width > 0, CSng(width), Single.MaxValue)

@@ -126,11 +126,11 @@ Namespace DevExpress.XtraEditors
                     Return Size
                 Case LabelAutoSizeMode.Vertical
                     Dim width = If(proposedSize.Width > Margin.Horizontal AndAlso proposedSize.Width < Integer.MaxValue \ 2, proposedSize.Width - Margin.Horizontal, Me.Width)
-                    Dim text = Measure(Math.Max(1, width - Padding.Horizontal))
-                    Return New Size(width, text.Height + Padding.Vertical)
+                    Dim textSize = Measure(Math.Max(1, width - Padding.Horizontal))
+                    Return New Size(width, textSize.Height + Padding.Vertical)
                 Case Else
-                    Dim text = Measure(0)
-                    Return New Size(text.Width + Padding.Horizontal, text.Height + Padding.Vertical)
+                    Dim textSize = Measure(0)
+                    Return New Size(textSize.Width + Padding.Horizontal, textSize.Height + Padding.Vertical)
             End Select
         End Function
 

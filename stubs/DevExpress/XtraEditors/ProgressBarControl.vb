@@ -1,5 +1,5 @@
 ' Stand-in for DevExpress's WinForms controls, built on Windows Forms: a progress bar that draws its
-' position and, with ShowTitle, its percentage.
+' position and, with ShowTitle, its percentage (or the position itself when PercentView is off).
 Imports DevExpress.XtraEditors.Repository
 
 Namespace DevExpress.XtraEditors

@@ -101,10 +101,10 @@ Namespace DevExpress.XtraEditors
 
         ''' <summary>The smallest size that shows the caption and image whole.</summary>
         Public Function CalcBestSize() As Size
-            Dim text = TextRenderer.MeasureText(If(Me.Text, ""), Font, New Size(Integer.MaxValue, Integer.MaxValue), TextFormatFlags.NoPrefix Or TextFormatFlags.SingleLine)
+            Dim textSize = TextRenderer.MeasureText(If(Text, ""), Font, New Size(Integer.MaxValue, Integer.MaxValue), TextFormatFlags.NoPrefix Or TextFormatFlags.SingleLine)
             Dim img = ImageOptions.GetImage()
-            Dim width = text.Width + 12
-            Dim height = text.Height + 8
+            Dim width = textSize.Width + 12
+            Dim height = textSize.Height + 8
             If img IsNot Nothing Then
                 width += img.Width + ImageOptions.ImageToTextIndent
                 height = Math.Max(height, img.Height + 8)
