@@ -234,7 +234,7 @@ Partial Public Class MainForm
             If splitMain.Width > 0 Then
                 ' The position is stored as a ratio so it still fits after a different window size
                 ' or DPI.
-                _userSettings.SplitterRatio = CDbl(splitMain.SplitterPosition) / CDbl(splitMain.Width)
+                _userSettings.SplitterRatio = splitMain.SplitterPosition / splitMain.Width
             End If
             _userSettings.LastSourceTabIndex = tabSource.SelectedTabPageIndex
             _userSettings.LastOutlineFormatIndex = SelectedOutlineFormatIndex
